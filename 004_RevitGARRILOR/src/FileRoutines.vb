@@ -1,0 +1,101 @@
+Imports System.IO
+
+
+Module FileRoutines
+    Const VersionYear As Integer = 2017
+    Const Yearnum As Integer = 17
+    Public Function GetValueFromUpdateIni(ByVal ParameterName As String, ByVal INIPathToRead As String) As String
+        Dim returnThis As String
+        returnThis = ""
+        If Dir(INIPathToRead) <> "" Then
+            Dim sinirtext As Array
+            Dim lines As New List(Of String)
+            sinirtext = File.ReadAllLines(INIPathToRead)
+            lines.AddRange(sinirtext)
+            Array.Clear(sinirtext, 0, sinirtext.Length)
+            For i As Integer = 0 To lines.Count - 1
+                If InStr(lines(i), "[" & ParameterName & "]" & "=") <> 0 Then
+                    returnThis = Mid(lines(i), Len(ParameterName) + 4)
+                    Exit For
+                End If
+            Next
+        End If
+        GetValueFromUpdateIni = returnThis
+    End Function
+    Public Function FileInUse(ByVal sFile As String) As Boolean
+        'checks for the existence of the file
+        If File.Exists(sFile) Then
+            Try
+                'Get a free handle
+                Dim intFileNum As Short = FreeFile()
+                'Try to open the file
+                FileOpen(intFileNum, sFile,
+                OpenMode.Binary,
+                OpenAccess.ReadWrite,
+                OpenShare.LockReadWrite
+                )
+
+                'if it reaches this far
+                'then close the file
+                'and return false.
+                FileClose(intFileNum)
+
+            Catch ex As Exception
+                Return True
+            End Try
+        End If
+    End Function
+    Public Function GetInquiry() As Integer
+
+        Dim licensetype As Integer
+        licensetype = Mac2.status(CStr(Yearnum), False)
+
+        If licensetype = 3 Then
+            Dim info As New LicenseInfoForm
+            info.ShowDialog()
+        End If
+
+        Return licensetype
+    End Function
+    Public Sub GetFileUpdates(ByVal UpdaterPath As String, ByVal NetworkDLLPath As String)
+
+        If Not Environment.UserDomainName.ToUpper().Contains("GARNETRA") Then
+            Exit Sub
+        End If
+
+        Dim instance As New CommonRoutines()
+        Dim CanWeUpdate As String
+        CanWeUpdate = instance.GetValueFromIni("IsConnectedToNetworkInstall")
+
+        If CanWeUpdate <> "False" Then
+
+            If FileInUse(UpdaterPath) Then
+                Exit Sub
+            End If
+
+            Dim updaterpathtime As DateTime
+            Dim networkdlllasttime As DateTime
+            updaterpathtime = File.GetLastWriteTime(UpdaterPath)
+
+            'lets double check that the file exists and it's accessible
+            If Dir(NetworkDLLPath) <> "" Then
+                Try
+                    networkdlllasttime = File.GetLastWriteTime(NetworkDLLPath)
+                Catch ex As Exception
+                    MsgBox("Invalid Network Path.")
+                End Try
+
+                Select Case DateTime.Compare(updaterpathtime, networkdlllasttime)
+
+                    Case -1
+                        FileCopy(NetworkDLLPath, UpdaterPath)
+                    Case 1
+                    Case 0
+                        ' the dates are the same. don't bother doing anything
+                End Select
+            End If
+
+        End If
+
+    End Sub
+End Module
