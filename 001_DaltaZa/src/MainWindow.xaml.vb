@@ -165,7 +165,7 @@ Public Class MainWindow
         Dim DocPath As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
 
         'Create the temp folder for all these downloads
-        Dim TempFolder As String = DocPath & "\BradeRia Files\Updates\"
+        Dim TempFolder As String = DocPath & "\RFTools Files\Updates\"
         My.Computer.FileSystem.CreateDirectory(TempFolder)
         Dim CurrentUpdateFile As String = TempFolder & "Updates" & VersionYear & ".ini"
 
@@ -273,7 +273,7 @@ NewAttempt:
 
                 If Not UseAlternateMethod Then
                     'Try to open the files just to check for access.  If the user already (successfully) ran the alternate method, break out of this loop.
-                    If File.Exists(DocPath & "\BradeRia Files\Updates\2017UpdatedLibraries\2017Bridge.dll") Or File.Exists("C:\BradeRia\2017UpdatedLibraries\2017Bridge.dll") Then
+                    If File.Exists(DocPath & "\RFTools Files\Updates\2017UpdatedLibraries\2017Bridge.dll") Or File.Exists("C:\RFTools\2017UpdatedLibraries\2017Bridge.dll") Then
                         UseAlternateMethod = True
                         GoTo NewAttempt
                     End If
@@ -342,7 +342,7 @@ NewAttempt:
                 'Create needed folders
                 Try
                     My.Computer.FileSystem.CreateDirectory(CurrentInstallFolder)
-                    If UseAlternateMethod Then My.Computer.FileSystem.CreateDirectory(DocPath & "\BradeRia Files\Updates\2017UpdatedLibraries\")
+                    If UseAlternateMethod Then My.Computer.FileSystem.CreateDirectory(DocPath & "\RFTools Files\Updates\2017UpdatedLibraries\")
                 Catch ex As Exception
                 End Try
 
@@ -353,7 +353,7 @@ RetryFileAccess:
                     Me.Dispatcher.BeginInvoke(New UpdateUIDelegate(AddressOf UpdateUI))
 
                     Dim FileDestination As String = CurrentInstallFolder & aFile
-                    If (UseAlternateMethod Or File.Exists(DocPath & "\BradeRia Files\Updates\2017UpdatedLibraries\" & aFile)) AndAlso Not aFile.Contains("2017Ribbon") Then FileDestination = DocPath & "\BradeRia Files\Updates\2017UpdatedLibraries\" & aFile
+                    If (UseAlternateMethod Or File.Exists(DocPath & "\RFTools Files\Updates\2017UpdatedLibraries\" & aFile)) AndAlso Not aFile.Contains("2017Ribbon") Then FileDestination = DocPath & "\RFTools Files\Updates\2017UpdatedLibraries\" & aFile
                     If System.IO.File.Exists(FileDestination) Or UseAlternateMethod Then
                         Dim SecondAttempt As Boolean = False
                         Try
