@@ -44,7 +44,7 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
             string ADDINFilename = AppDataPath + "\\Autodesk\\ApplicationPlugins\\ZenvaRexToolsInstallManager" + VersionYear + ".bundle\\ZenvaRexToolsInstallManager" + VersionYear + ".addin";
             string INIFileName = MyDocsPath + "\\RFTools Files\\RFSettings.ini";
             //Reset Ini only if the Install Manager was removed - allows people to keep Ini/Ribbon after running install manager
-            if (File.Exists(ADDINFilename) == false && FileRoutines.GetValueFromUpdateIni("CreatedByInstallManager" + VersionYear, INIFileName) == "True")
+            if (File.Exists(ADDINFilename) == false && ReadValueFromIni("CreatedByInstallManager" + VersionYear, INIFileName) == "True")
             {
                 try
                 {
@@ -101,20 +101,20 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
             filepath = foldpath + "Updates" + VersionYear + ".ini";
             if (System.IO.File.Exists(filepath) == true)
             {
-                 prpXfmrversion = FileRoutines.GetValueFromUpdateIni(VersionYear + "ParameterXfmr", filepath);
-                 familyschedversion = FileRoutines.GetValueFromUpdateIni(VersionYear + "AddIns", filepath);
-                 localribbonbridgeversion = FileRoutines.GetValueFromUpdateIni(VersionYear + "Bridge", filepath);
-                 formgraphversion = FileRoutines.GetValueFromUpdateIni(VersionYear + "FormGraph", filepath);
-                 localribbonversion = FileRoutines.GetValueFromUpdateIni(VersionYear + "Ribbon", filepath);
+                 prpXfmrversion = ReadValueFromIni(VersionYear + "ParameterXfmr", filepath);
+                 familyschedversion = ReadValueFromIni(VersionYear + "AddIns", filepath);
+                 localribbonbridgeversion = ReadValueFromIni(VersionYear + "Bridge", filepath);
+                 formgraphversion = ReadValueFromIni(VersionYear + "FormGraph", filepath);
+                 localribbonversion = ReadValueFromIni(VersionYear + "Ribbon", filepath);
             }
             else
             {
                 FileRoutines.CreateNewUpdateIni();
-                prpXfmrversion = FileRoutines.GetValueFromUpdateIni(VersionYear + "ParameterXfmr", filepath);
-                familyschedversion = FileRoutines.GetValueFromUpdateIni(VersionYear + "AddIns", filepath);
-                localribbonbridgeversion = FileRoutines.GetValueFromUpdateIni(VersionYear + "Bridge", filepath);
-                formgraphversion = FileRoutines.GetValueFromUpdateIni(VersionYear + "FormGraph", filepath);
-                localribbonversion = FileRoutines.GetValueFromUpdateIni(VersionYear + "Ribbon", filepath);
+                prpXfmrversion = ReadValueFromIni(VersionYear + "ParameterXfmr", filepath);
+                familyschedversion = ReadValueFromIni(VersionYear + "AddIns", filepath);
+                localribbonbridgeversion = ReadValueFromIni(VersionYear + "Bridge", filepath);
+                formgraphversion = ReadValueFromIni(VersionYear + "FormGraph", filepath);
+                localribbonversion = ReadValueFromIni(VersionYear + "Ribbon", filepath);
             }
 
             string updatepath = null;
@@ -132,11 +132,11 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
             }
             if (File.Exists(updatepath) == true)
             {
-                pRPversion = FileRoutines.GetValueFromUpdateIni(VersionYear + "ParameterXfmr", updatepath);
-                fSCversion = FileRoutines.GetValueFromUpdateIni(VersionYear + "AddIns", updatepath);
-                ribbrigversion = FileRoutines.GetValueFromUpdateIni(VersionYear + "Bridge", updatepath);
-                frmgrfversion = FileRoutines.GetValueFromUpdateIni(VersionYear + "FormGraph", updatepath);
-                ribbversion = FileRoutines.GetValueFromUpdateIni(VersionYear + "Ribbon", updatepath);
+                pRPversion = ReadValueFromIni(VersionYear + "ParameterXfmr", updatepath);
+                fSCversion = ReadValueFromIni(VersionYear + "AddIns", updatepath);
+                ribbrigversion = ReadValueFromIni(VersionYear + "Bridge", updatepath);
+                frmgrfversion = ReadValueFromIni(VersionYear + "FormGraph", updatepath);
+                ribbversion = ReadValueFromIni(VersionYear + "Ribbon", updatepath);
             }
             else
             {
@@ -201,6 +201,17 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
 
                 if (result == System.Windows.Forms.DialogResult.Yes)
                 {
+                    StartUpdater(foldpath);
+                }
+            }
+        }
+        /////////RIBBON UPDATE COUNTER///////////////////////////////////////////////////////////////////////////////
+        return Autodesk.Revit.UI.Result.Succeeded;
+    }
+
+    //WRITES THE UPDATER AND STARTS IT (SHUTDOWN CHECK AND GET UPDATES BUTTON)
+    internal void StartUpdater(string foldpath)
+    {
                     try
                     {
                         string sCurrentExePath = foldpath + VersionYear + "DaltaZa.exe";
@@ -247,11 +258,6 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
                     catch (Exception)
                     {
                     }
-                }
-            }
-        }
-        /////////RIBBON UPDATE COUNTER///////////////////////////////////////////////////////////////////////////////
-        return Autodesk.Revit.UI.Result.Succeeded;
     }
 
     private void CreateGARRILORRibbon(UIControlledApplication application)
@@ -374,7 +380,7 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
             RibbonPanel mypannel = null;
 
             //PANEL SHOW ANY TOOLBAR USED//
-            if (bShowRayCast | bShowZoomSelection | bShowOpenCAD | bShowOpenProjectFolder | bShowDraftXL | bShowParamLink | bShowParamScheduler | bShow3DSections | bShowPRP)
+            if (bShowRayCast | bShowZoomSelection | bShowOpenCAD | bShowOpenProjectFolder | bShowDraftXL | bShowParamLink | bShowProjectSetup | bShowParamScheduler | bShow3DSections | bShowPRP)
             {
                 mypannel = application.CreateRibbonPanel(mytoolname, PrpPnlTxt);
             }

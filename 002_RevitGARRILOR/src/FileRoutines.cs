@@ -1,0 +1,23 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+
+namespace Revit.GARRILOR
+{
+public static class FileRoutines
+{
+    //WRITES A NEW UPDATE FILE HOLDING THE VERSIONS ASSUMED WHEN IT IS MISSING
+    public static void CreateNewUpdateIni()
+    {
+        string VersionYear = "2017";
+        string filepath = Environment.GetFolderPath(Environment.SpecialFolder.Personal) + "\\RFTools Files\\Updates\\Updates" + VersionYear + ".ini";
+        List<string> filelineslist = new List<string>();
+        filelineslist.Add("[" + VersionYear + "ParameterXfmr]=1.0.0");
+        filelineslist.Add("[" + VersionYear + "AddIns]=1.0.0");
+        filelineslist.Add("[" + VersionYear + "Bridge]=1.0.0");
+        filelineslist.Add("[" + VersionYear + "FormGraph]=1.0.0");
+        filelineslist.Add("[" + VersionYear + "Ribbon]=1.0.0");
+        File.WriteAllLines(filepath, filelineslist, System.Text.Encoding.Unicode);
+    }
+}
+}
