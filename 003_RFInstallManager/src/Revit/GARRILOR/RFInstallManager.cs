@@ -106,7 +106,7 @@ namespace Revit.GARRILOR
        private string PerUserAddinFolder = UserAppDataPath 
              + @"\Autodesk\Revit\Addins\"+ VersionYear +@"\";
         private string PerUserInstallFolder = UserAppDataPath
-             + @"\Autodesk\Revit\Addins\" + VersionYear + @"\RushforthToolsForRevit" + VersionYear + @".bundle" + @"\";
+             + @"\Autodesk\Revit\Addins\" + VersionYear + @"\ZenvarexToolsForRevit" + VersionYear + @".bundle" + @"\";
 
         private string PerComputerInstallFolder = AppDataPath
              + @"\Autodesk\ApplicationPlugins\ZenvarexToolsForRevit" + VersionYear 
