@@ -22,6 +22,27 @@ Module FileRoutines
         End If
         GetValueFromUpdateIni = returnThis
     End Function
+    Public Sub WriteValueToIni(ByVal IniFile As String, ByVal ParameterName As String, ByVal Value As String)
+        ' A key already in the file is replaced on its own line, a missing one appended, other lines
+        ' kept; the file is created when missing and written as Unicode, as the other ini writers do.
+        Dim lines As New List(Of String)
+        If File.Exists(IniFile) Then
+            lines.AddRange(File.ReadAllLines(IniFile))
+        End If
+        Dim keyLine As Integer = -1
+        For i As Integer = 0 To lines.Count - 1
+            If InStr(lines(i), "[" & ParameterName & "]=") <> 0 Then
+                keyLine = i
+                Exit For
+            End If
+        Next
+        If keyLine = -1 Then
+            lines.Add("[" & ParameterName & "]=" & Value)
+        Else
+            lines(keyLine) = "[" & ParameterName & "]=" & Value
+        End If
+        File.WriteAllLines(IniFile, lines, System.Text.Encoding.Unicode)
+    End Sub
     Public Function FileInUse(ByVal sFile As String) As Boolean
         'checks for the existence of the file
         If File.Exists(sFile) Then
