@@ -26,9 +26,15 @@ runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.ex
 # The parts write under MyDocuments ($HOME) and ApplicationData ($HOME/.config): the tests get a
 # fresh home of their own.
 export HOME=$(mktemp -d)
+out=$(mktemp)
+set +e
 mono "$runner" \
   004_RevitGARRILOR/tests/bin/Debug/net48/BridgeTests.dll \
   001_DaltaZa/tests/bin/Debug/net48/DaltaZaTests.dll \
   002_RevitGARRILOR/tests/bin/Debug/net48/RibbonTests.dll \
   003_RFInstallManager/tests/bin/Debug/net48/InstallManagerTests.dll \
-  -noshadow
+  -noshadow | tee "$out"
+rc=${PIPESTATUS[0]}
+# The runner's grand total as one plain line: total, errors, failed, skipped.
+awk '/GRAND TOTAL:/ { print "tests: " $3-$4-$5-$6 " passed, " $4+$5 " failed, " $6 " skipped" }' "$out"
+exit $rc
