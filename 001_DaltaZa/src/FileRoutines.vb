@@ -22,6 +22,13 @@ Module FileRoutines
         GetValueFromUpdateIni = returnThis
     End Function
 
+    'True when the web version is newer, compared part by part as numbers (1.0.10 is newer than 1.0.9); text that is no version compares as text
+    Public Function IsNewerVersion(ByVal WebVersion As String, ByVal CurrentVersion As String) As Boolean
+        Dim Web, Current As Version
+        If Version.TryParse(WebVersion, Web) AndAlso Version.TryParse(CurrentVersion, Current) Then Return Web > Current
+        Return WebVersion > CurrentVersion
+    End Function
+
     'Writes a new update file holding the versions assumed when it is missing
     Public Sub CreateNewUpdateIni()
         Dim DocPath As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)

@@ -190,9 +190,9 @@ Public Class MainWindow
         Dim WebUpdateFile As String = TempFolder & "WebUpdates" & VersionYear & ".ini"
         Try
             MyFileDownload = New WebFileDownloader
-            MyFileDownload.DownloadFile("http://www.tools-author.example/files/WebUpdates" & VersionYear & ".ini", WebUpdateFile)
+            MyFileDownload.DownloadFile("https://www.tools-author.example/files/WebUpdates" & VersionYear & ".ini", WebUpdateFile)
         Catch ex As Exception
-            MsgBox("Error retrieving updates: " & ex.Message, , "Unable To Connect To Web Updates")
+            If Not QuietInstall Then MsgBox("Error retrieving updates: " & ex.Message, , "Unable To Connect To Web Updates")
         End Try
         'Read Web resource versions if they exist
         If System.IO.File.Exists(WebUpdateFile) Then
@@ -220,27 +220,27 @@ NewAttempt:
         'Downloading and Copying Files
         ReDim Preserve aFilesToDownload(0)
         NumFilesToDownload = 0
-        If WebVersion_ParameterXfmr > CurrentVersion_ParameterXfmr Or PerformForceUpdate Or UseAlternateMethod Then
+        If FileRoutines.IsNewerVersion(WebVersion_ParameterXfmr, CurrentVersion_ParameterXfmr) Or PerformForceUpdate Or UseAlternateMethod Then
             ReDim Preserve aFilesToDownload(NumFilesToDownload)
             aFilesToDownload(NumFilesToDownload) = VersionYear & "ParameterXfmr.dll"
             NumFilesToDownload += 1
         End If
-        If WebVersion_AddIns > CurrentVersion_AddIns Or PerformForceUpdate Or UseAlternateMethod Then
+        If FileRoutines.IsNewerVersion(WebVersion_AddIns, CurrentVersion_AddIns) Or PerformForceUpdate Or UseAlternateMethod Then
             ReDim Preserve aFilesToDownload(NumFilesToDownload)
             aFilesToDownload(NumFilesToDownload) = VersionYear & "AddIns.dll"
             NumFilesToDownload += 1
         End If
-        If WebVersion_Bridge > CurrentVersion_Bridge Or PerformForceUpdate Or UseAlternateMethod Then
+        If FileRoutines.IsNewerVersion(WebVersion_Bridge, CurrentVersion_Bridge) Or PerformForceUpdate Or UseAlternateMethod Then
             ReDim Preserve aFilesToDownload(NumFilesToDownload)
             aFilesToDownload(NumFilesToDownload) = VersionYear & "Bridge.dll"
             NumFilesToDownload += 1
         End If
-        If WebVersion_FormGraph > CurrentVersion_FormGraph Or PerformForceUpdate Or UseAlternateMethod Then
+        If FileRoutines.IsNewerVersion(WebVersion_FormGraph, CurrentVersion_FormGraph) Or PerformForceUpdate Or UseAlternateMethod Then
             ReDim Preserve aFilesToDownload(NumFilesToDownload)
             aFilesToDownload(NumFilesToDownload) = VersionYear & "FormGraph.dll"
             NumFilesToDownload += 1
         End If
-        If WebVersion_Ribbon > CurrentVersion_Ribbon Or PerformForceUpdate Then
+        If FileRoutines.IsNewerVersion(WebVersion_Ribbon, CurrentVersion_Ribbon) Or PerformForceUpdate Then
             ReDim Preserve aFilesToDownload(NumFilesToDownload)
             aFilesToDownload(NumFilesToDownload) = VersionYear & "Ribbon.dll"
             NumFilesToDownload += 1
@@ -284,7 +284,7 @@ NewAttempt:
                         FileOpen(fnum, TempFolder & VersionYear & "ParameterXfmr.dll", OpenMode.Binary, OpenAccess.ReadWrite, OpenShare.LockReadWrite)
                         FileClose(fnum)
                     Catch ex As Exception
-                        If ex.Message.ToLower.Contains("is denied.") Then
+                        If TypeOf ex Is UnauthorizedAccessException Then
                             UseAlternateMethod = True
                             GoTo NewAttempt
                         End If
@@ -295,7 +295,7 @@ NewAttempt:
                         FileOpen(fnum, TempFolder & VersionYear & "AddIns.dll", OpenMode.Binary, OpenAccess.ReadWrite, OpenShare.LockReadWrite)
                         FileClose(fnum)
                     Catch ex As Exception
-                        If ex.Message.ToLower.Contains("is denied.") Then
+                        If TypeOf ex Is UnauthorizedAccessException Then
                             UseAlternateMethod = True
                             GoTo NewAttempt
                         End If
@@ -306,7 +306,7 @@ NewAttempt:
                         FileOpen(fnum, TempFolder & VersionYear & "Bridge.dll", OpenMode.Binary, OpenAccess.ReadWrite, OpenShare.LockReadWrite)
                         FileClose(fnum)
                     Catch ex As Exception
-                        If ex.Message.ToLower.Contains("is denied.") Then
+                        If TypeOf ex Is UnauthorizedAccessException Then
                             UseAlternateMethod = True
                             GoTo NewAttempt
                         End If
@@ -317,7 +317,7 @@ NewAttempt:
                         FileOpen(fnum, TempFolder & VersionYear & "FormGraph.dll", OpenMode.Binary, OpenAccess.ReadWrite, OpenShare.LockReadWrite)
                         FileClose(fnum)
                     Catch ex As Exception
-                        If ex.Message.ToLower.Contains("is denied.") Then
+                        If TypeOf ex Is UnauthorizedAccessException Then
                             UseAlternateMethod = True
                             GoTo NewAttempt
                         End If
@@ -333,7 +333,7 @@ NewAttempt:
                     CancelDisable = False
                     LabelMessage = "Downloading file " & FileNumber & " of " & aFilesToDownload.Length
                     Me.Dispatcher.BeginInvoke(New UpdateUIDelegate(AddressOf UpdateUI))
-                    MyFileDownload.DownloadFileWithProgress("http://www.tools-author.example/files/" & aFile, TempFolder & aFile)
+                    MyFileDownload.DownloadFileWithProgress("https://www.tools-author.example/files/" & aFile, TempFolder & aFile)
                     FileNumber += 1
                 Next
                 If UpdateCancelled Then Exit Sub
@@ -363,13 +363,14 @@ RetryFileAccess:
                             FileClose(fnum)
                         Catch ex As Exception
                             'Catch the first attempt to work with the file.  Try to use the alternate file save method if we can.
-                            If ex.Message.ToLower.Contains("is denied.") Then
+                            If TypeOf ex Is UnauthorizedAccessException Then
                                 If (Not UseAlternateMethod) And Not (aFile.Contains("2017Ribbon")) Then
                                     'This will retry the downloading process, this time using the DOC folder
                                     UseAlternateMethod = True
                                     GoTo NewAttempt
                                 End If
-                            Else
+                            ElseIf TypeOf ex Is IOException AndAlso (ex.HResult And &HFFFF) = 32 Then
+                                'Sharing violation: the file is in use
                                 SecondAttempt = True
                             End If
                         End Try
