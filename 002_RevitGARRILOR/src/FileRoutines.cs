@@ -19,5 +19,13 @@ public static class FileRoutines
         filelineslist.Add("[" + VersionYear + "Ribbon]=1.0.0");
         File.WriteAllLines(filepath, filelineslist, System.Text.Encoding.Unicode);
     }
+
+    //TRUE WHEN THE WEB VERSION IS NEWER, COMPARED PART BY PART AS NUMBERS (1.0.10 IS NEWER THAN 1.0.9); TEXT THAT IS NO VERSION COMPARES AS TEXT
+    public static bool IsNewerVersion(string webversion, string localversion)
+    {
+        Version web, local;
+        if (Version.TryParse(webversion, out web) && Version.TryParse(localversion, out local)) return web > local;
+        return webversion.CompareTo(localversion) > 0;
+    }
 }
 }

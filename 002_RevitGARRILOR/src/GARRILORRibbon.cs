@@ -154,32 +154,32 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
             updatesneededcount = 0;
 
             //COMPARE VALUES
-            if (pRPversion.CompareTo(prpXfmrversion) > 0)
+            if (FileRoutines.IsNewerVersion(pRPversion, prpXfmrversion))
             {
                 Array.Resize(ref updatesneeded, updatesneededcount + 1);
                 updatesneeded[updatesneededcount] = VersionYear + "ParameterXfmr.dll";
                 updatesneededcount = updatesneededcount + 1;
             }
-            if (fSCversion.CompareTo(familyschedversion) > 0)
+            if (FileRoutines.IsNewerVersion(fSCversion, familyschedversion))
             {
                 Array.Resize(ref updatesneeded, updatesneededcount + 1);
                 updatesneeded[updatesneededcount] = VersionYear + "AddIns.dll";
                 updatesneededcount = updatesneededcount + 1;
             }
-            if (ribbrigversion.CompareTo(localribbonbridgeversion) > 0)
+            if (FileRoutines.IsNewerVersion(ribbrigversion, localribbonbridgeversion))
             {
                 Array.Resize(ref updatesneeded, updatesneededcount + 1);
                 updatesneeded[updatesneededcount] = VersionYear + "Bridge.dll";
                 updatesneededcount = updatesneededcount + 1;
             }
-            if (frmgrfversion.CompareTo(formgraphversion) > 0)
+            if (FileRoutines.IsNewerVersion(frmgrfversion, formgraphversion))
             {
                 Array.Resize(ref updatesneeded, updatesneededcount + 1);
                 updatesneeded[updatesneededcount] = VersionYear + "FormGraph.dll";
                 updatesneededcount = updatesneededcount + 1;
             }
             Boolean MakeRibbonUpdate = false;
-            if (ribbversion.CompareTo(localribbonversion) > 0)
+            if (FileRoutines.IsNewerVersion(ribbversion, localribbonversion))
             {
                 Array.Resize(ref updatesneeded, updatesneededcount + 1);
                 updatesneeded[updatesneededcount] = VersionYear + "Ribbon.dll";
@@ -255,8 +255,9 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
                             }
                         }
                     }
-                    catch (Exception)
+                    catch (Exception exception_up)
                     {
+                        System.Windows.Forms.MessageBox.Show(exception_up.Message, "RF Tools Update");
                     }
     }
 
@@ -837,13 +838,19 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
         }
     }
 
+    [System.Runtime.InteropServices.DllImport("gdi32.dll")]
+    static extern bool DeleteObject(IntPtr hObject);
+
     private BitmapSource LoadBitmap(System.Drawing.Bitmap source)
     {
-        return System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(
-                    source.GetHbitmap(),
+        IntPtr hbitmap = source.GetHbitmap();
+        BitmapSource image = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(
+                    hbitmap,
                     IntPtr.Zero,
                     System.Windows.Int32Rect.Empty,
                     BitmapSizeOptions.FromEmptyOptions());
+        DeleteObject(hbitmap);
+        return image;
     }
 
     public void CheckRibbonUpdates()
@@ -986,7 +993,11 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
             updatefound = "C:\\Revit\\Common\\FilePaths.ini";
             if (System.IO.File.Exists(updatefound))
             {
-                System.IO.File.WriteAllText(mysettingspath, Properties.Resources.RFTools);
+                try
+                {
+                    System.IO.File.WriteAllText(mysettingspath, Properties.Resources.RFTools);
+                }
+                catch { }
             }
         }
     }
