@@ -170,21 +170,22 @@ namespace Revit.GARRILOR
             File.WriteAllBytes(InstallDirectory + @"Contents\" + VersionYear + "ParameterXfmr.dll", Resources._2017ParameterXfmr);
             File.WriteAllBytes(InstallDirectory + @"Contents\" + VersionYear + "Ribbon.dll", Resources._2017Ribbon);
 
-            // The manifest goes straight into the version's addin folder, not inside the bundle;
-            // this is the file the check at the top of this method looks for.
-            File.WriteAllBytes(PerUserAddinFolder+"ZenvarexToolsForRevit"+VersionYear+".addin", Resources.ZenvarexToolsForRevit2017);
-
             File.WriteAllText(InstallDirectory + @"Contents\Help\ZenvarexToolsForRevit" + VersionYear + "Help.htm", Resources.ZenvarexToolsForRevit2017Help);
             File.WriteAllText(InstallDirectory + @"Contents\Help\Resources\" + @"appstore-combined.min.css", Resources.appstore_combined_min);
-            Resources.mqdefault_1_.Save(InstallDirectory + @"Contents\Help\Resources\" + @"mqdefault(1).jpg");
+            using (var picture = Resources.mqdefault_1_) picture.Save(InstallDirectory + @"Contents\Help\Resources\" + @"mqdefault(1).jpg");
 
             File.WriteAllBytes(InstallDirectory + @"Contents\Help\Resources\" + @"ZenvarexToolsForRevitUserGuide.pdf", Resources.ZenvarexToolsForRevitUserGuide);
 
-            Resources.mqdefault_2_.Save(InstallDirectory + @"Contents\Help\Resources\" + @"mqdefault(2).jpg");
-            Resources.mqdefault.Save(InstallDirectory + @"Contents\Help\Resources\" + @"mqdefault.jpg");
-            Resources.resized_5a683c65_cade_40b7_b128_a94a48d22d7d_.Save(InstallDirectory + @"Contents\Help\Resources\" + @"resized_5a683c65-cade-40b7-b128-a94a48d22d7d_.png");
+            using (var picture = Resources.mqdefault_2_) picture.Save(InstallDirectory + @"Contents\Help\Resources\" + @"mqdefault(2).jpg");
+            using (var picture = Resources.mqdefault) picture.Save(InstallDirectory + @"Contents\Help\Resources\" + @"mqdefault.jpg");
+            using (var picture = Resources.resized_5a683c65_cade_40b7_b128_a94a48d22d7d_) picture.Save(InstallDirectory + @"Contents\Help\Resources\" + @"resized_5a683c65-cade-40b7-b128-a94a48d22d7d_.png");
             File.WriteAllBytes(InstallDirectory+ @"Contents\Help\Resources\" + @"RFT.ico", Resources.RFTico);
-            Resources.ZenvaRexLogo_256.Save(InstallDirectory + @"Contents\Help\Resources\" + @"ZenvaRexLogo 256.png");
+            using (var picture = Resources.ZenvaRexLogo_256) picture.Save(InstallDirectory + @"Contents\Help\Resources\" + @"ZenvaRexLogo 256.png");
+
+            // The manifest goes straight into the version's addin folder, not inside the bundle;
+            // this is the file the check at the top of this method looks for. It is written after
+            // the bundle's files, so an install that fails on the way is tried again at the next start.
+            File.WriteAllBytes(PerUserAddinFolder+"ZenvarexToolsForRevit"+VersionYear+".addin", Resources.ZenvarexToolsForRevit2017);
                 string MyDocsFolder = null;
                 MyDocsFolder = System.Environment.GetFolderPath(Environment.SpecialFolder.Personal);
 
