@@ -141,8 +141,10 @@ Public Class UpdateEditKeynotes
         Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
         ' Late-bound call to the tool's own Execute with the same three arguments. Its Result
         ' comes back boxed; CInt takes the integer value, which converts back to Result on
-        ' return.
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, New Object() {revit, message, elements}))
+        ' return. The text the tool leaves in the message slot goes back to the caller.
+        Dim args As Object() = {revit, message, elements}
+        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        message = CStr(args(1))
         Return Ret
     End Function
 
@@ -176,7 +178,9 @@ Public Class UpdateRefreshKeynoteDB
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
         Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, New Object() {revit, message, elements}))
+        Dim args As Object() = {revit, message, elements}
+        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        message = CStr(args(1))
         Return Ret
     End Function
 
@@ -210,7 +214,9 @@ Public Class UpdateOpenProjectFolder
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
         Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, New Object() {revit, message, elements}))
+        Dim args As Object() = {revit, message, elements}
+        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        message = CStr(args(1))
         Return Ret
     End Function
 
@@ -262,7 +268,9 @@ Public Class UpdatePowerSuite
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
         Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, New Object() {revit, message, elements}))
+        Dim args As Object() = {revit, message, elements}
+        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        message = CStr(args(1))
         Return Ret
     End Function
 
@@ -296,7 +304,9 @@ Public Class UpdateRetrieveDBChanges
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
         Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, New Object() {revit, message, elements}))
+        Dim args As Object() = {revit, message, elements}
+        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        message = CStr(args(1))
         Return Ret
     End Function
 
@@ -330,7 +340,9 @@ Public Class UpdateRemoveFromCkt
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
         Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, New Object() {revit, message, elements}))
+        Dim args As Object() = {revit, message, elements}
+        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        message = CStr(args(1))
         Return Ret
     End Function
 
@@ -364,7 +376,9 @@ Public Class UpdateMergeCkts
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
         Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, New Object() {revit, message, elements}))
+        Dim args As Object() = {revit, message, elements}
+        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        message = CStr(args(1))
         Return Ret
     End Function
 
@@ -398,7 +412,9 @@ Public Class UpdateWorksetMerge
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
         Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, New Object() {revit, message, elements}))
+        Dim args As Object() = {revit, message, elements}
+        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        message = CStr(args(1))
         Return Ret
     End Function
 
@@ -431,7 +447,9 @@ Public Class UpdateSpaceAndZoneTools
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
         Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, New Object() {revit, message, elements}))
+        Dim args As Object() = {revit, message, elements}
+        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        message = CStr(args(1))
         Return Ret
     End Function
 
@@ -464,7 +482,9 @@ Public Class UpdateRaytraceCopyWindows
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
         Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, New Object() {revit, message, elements}))
+        Dim args As Object() = {revit, message, elements}
+        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        message = CStr(args(1))
         Return Ret
     End Function
 
@@ -490,6 +510,7 @@ Public Class UpdateLicenseInfo
 
         ' Modal; Execute continues only after the form is closed.
         myRFLicInfo.ShowDialog()
+        myRFLicInfo.Dispose()
         Return ctSuprtRes
 
     End Function
@@ -515,6 +536,7 @@ Public Class ConfigureToolbar
         myRFOptionsWindow = New RFOptionsForm
 
         myRFOptionsWindow.ShowDialog()
+        myRFOptionsWindow.Dispose()
         Return ctSuprtRes
 
     End Function
@@ -547,7 +569,9 @@ Public Class UpdateReferenceDB
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
         Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, New Object() {revit, message, elements}))
+        Dim args As Object() = {revit, message, elements}
+        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        message = CStr(args(1))
         Return Ret
     End Function
 

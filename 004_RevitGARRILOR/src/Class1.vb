@@ -53,7 +53,11 @@ Public Class UpdateAshraeViewer : Implements IExternalCommand
         networkpath2017ParameterXfmr = instance.GetNetworkPathForDll("ADNPlugin-RMEAshraeViewer.dll")
 
         If Not System.IO.File.Exists(aDllName) Then
-            FileCopy(networkpath2017ParameterXfmr, aDllName)
+            Try
+                FileCopy(networkpath2017ParameterXfmr, aDllName)
+            Catch ex As Exception
+                'No copy to be had (off the network): the check below stops the command
+            End Try
         End If
 
 
@@ -73,6 +77,7 @@ Public Class UpdateAshraeViewer : Implements IExternalCommand
             parameters(2) = elements
 
             Dim result As Autodesk.Revit.UI.Result = anObject.GetType.InvokeMember("Execute", Reflection.BindingFlags.InvokeMethod, Nothing, anObject, parameters)
+            message = CStr(parameters(1))
 
             Return result
 

@@ -284,6 +284,7 @@ Public Class UpdateShowSelection
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
             Dim args As Object() = {revit, message, elements}
             Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            message = CStr(args(1))
 #End Region
             Return en
         End If
@@ -311,6 +312,7 @@ Public Class UpdateCktNameAndRating
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
             Dim args As Object() = {revit, message, elements}
             Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            message = CStr(args(1))
 #End Region
             Return en
         End If
@@ -392,6 +394,7 @@ Public Class UpdateFreeMove
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
             Dim args As Object() = {revit, message, elements}
             Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            message = CStr(args(1))
 #End Region
             Return en
         End If
@@ -419,6 +422,7 @@ Public Class UpdateCircuitTagForSchedule
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
             Dim args As Object() = {revit, message, elements}
             Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            message = CStr(args(1))
 #End Region
             Return en
         End If
@@ -446,6 +450,7 @@ Public Class UpdateRaytraceMoveToClosestWall
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
             Dim args As Object() = {revit, message, elements}
             Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            message = CStr(args(1))
 #End Region
             Return en
         End If

@@ -26,12 +26,13 @@ Public Class UpdateRaytraceElementCreatorSub
         parameters(0) = revit
         parameters(1) = message
         parameters(2) = elements
-        Return objType.InvokeMember(
+        Execute = objType.InvokeMember(
             "Execute",
             Reflection.BindingFlags.InvokeMethod,
             Nothing,
             toolObject,
             parameters)
+        message = CStr(parameters(1))
     End Function
 #End Region
 End Class
@@ -62,12 +63,13 @@ Public Class UpdateOpenSelectedLink
         parameters(0) = revit
         parameters(1) = message
         parameters(2) = elements
-        Return objType.InvokeMember(
+        Execute = objType.InvokeMember(
             "Execute",
             Reflection.BindingFlags.InvokeMethod,
             Nothing,
             toolObject,
             parameters)
+        message = CStr(parameters(1))
     End Function
 #End Region
 End Class
@@ -97,12 +99,13 @@ Public Class UpdateOtherTool2
         parameters(0) = revit
         parameters(1) = message
         parameters(2) = elements
-        Return objType.InvokeMember(
+        Execute = objType.InvokeMember(
             "Execute",
             Reflection.BindingFlags.InvokeMethod,
             Nothing,
             toolObject,
             parameters)
+        message = CStr(parameters(1))
     End Function
 #End Region
 End Class
@@ -132,12 +135,13 @@ Public Class UpdateSetRevitIniValues
         parameters(0) = revit
         parameters(1) = message
         parameters(2) = elements
-        Return objType.InvokeMember(
+        Execute = objType.InvokeMember(
             "Execute",
             Reflection.BindingFlags.InvokeMethod,
             Nothing,
             toolObject,
             parameters)
+        message = CStr(parameters(1))
     End Function
 #End Region
 End Class
@@ -279,12 +283,13 @@ Public Class UpdateRaytraceMoveDown
         parameters(0) = revit
         parameters(1) = message
         parameters(2) = elements
-        Return objType.InvokeMember(
+        Execute = objType.InvokeMember(
             "Execute",
             Reflection.BindingFlags.InvokeMethod,
             Nothing,
             toolObject,
             parameters)
+        message = CStr(parameters(1))
     End Function
 #End Region
 End Class
@@ -314,12 +319,13 @@ Public Class UpdateRaytraceMoveUp
         parameters(0) = revit
         parameters(1) = message
         parameters(2) = elements
-        Return objType.InvokeMember(
+        Execute = objType.InvokeMember(
             "Execute",
             Reflection.BindingFlags.InvokeMethod,
             Nothing,
             toolObject,
             parameters)
+        message = CStr(parameters(1))
     End Function
 #End Region
 End Class
@@ -350,12 +356,13 @@ Public Class UpdateCADLineWeightFile
         parameters(0) = revit
         parameters(1) = message
         parameters(2) = elements
-        Return objType.InvokeMember(
+        Execute = objType.InvokeMember(
             "Execute",
             Reflection.BindingFlags.InvokeMethod,
             Nothing,
             toolObject,
             parameters)
+        message = CStr(parameters(1))
     End Function
 #End Region
 End Class
@@ -385,12 +392,13 @@ Public Class UpdateElecFixtureCktTagger
         parameters(0) = revit
         parameters(1) = message
         parameters(2) = elements
-        Return objType.InvokeMember(
+        Execute = objType.InvokeMember(
             "Execute",
             Reflection.BindingFlags.InvokeMethod,
             Nothing,
             toolObject,
             parameters)
+        message = CStr(parameters(1))
     End Function
 #End Region
 End Class
@@ -420,12 +428,13 @@ Public Class UpdateHomeRunCreator
         parameters(0) = revit
         parameters(1) = message
         parameters(2) = elements
-        Return objType.InvokeMember(
+        Execute = objType.InvokeMember(
             "Execute",
             Reflection.BindingFlags.InvokeMethod,
             Nothing,
             toolObject,
             parameters)
+        message = CStr(parameters(1))
     End Function
 #End Region
 End Class
@@ -455,12 +464,13 @@ Public Class UpdateTrainingSurvey
         parameters(0) = revit
         parameters(1) = message
         parameters(2) = elements
-        Return objType.InvokeMember(
+        Execute = objType.InvokeMember(
             "Execute",
             Reflection.BindingFlags.InvokeMethod,
             Nothing,
             toolObject,
             parameters)
+        message = CStr(parameters(1))
     End Function
 #End Region
 End Class
@@ -493,12 +503,13 @@ Public Class UpdateFamilyLoadForm
             parameters(0) = revit
             parameters(1) = message
             parameters(2) = elements
-            Return objType.InvokeMember(
+            Execute = objType.InvokeMember(
                 "Execute",
                 Reflection.BindingFlags.InvokeMethod,
                 Nothing,
                 toolObject,
                 parameters)
+            message = CStr(parameters(1))
         End If
     End Function
 #End Region
@@ -533,6 +544,7 @@ Public Class UpdateAHUWizard
         networkDllFilePath3 = comm.GetNetworkPathForDll(fileName3)
         If FileSystem.Dir(updatePath1) = "" Then
             MsgBox("Error loading.  Please Verify that the addin has been installed correctly.")
+            Return Autodesk.Revit.UI.Result.Failed
         Else
             FileRoutines.GetFileUpdates(updatePath1, networkDllFilePath1)
             FileRoutines.GetFileUpdates(updatePath2, networkDllFilePath2)
@@ -544,12 +556,13 @@ Public Class UpdateAHUWizard
             parameters(0) = revit
             parameters(1) = message
             parameters(2) = elements
-            Return objType.InvokeMember(
+            Execute = objType.InvokeMember(
                 "Execute",
                 Reflection.BindingFlags.InvokeMethod,
                 Nothing,
                 toolObject,
                 parameters)
+            message = CStr(parameters(1))
         End If
     End Function
 #End Region
