@@ -43,20 +43,20 @@ Public Class CommonRoutines
         If Dir(NetworkBase, FileAttribute.Normal) <> "" Then
 
             Dim tmpAllLines() As String
-            Dim SoftwareList As New List(Of String)
+            Dim IniLines As New List(Of String)
 
             tmpAllLines = File.ReadAllLines(NetworkBase)
-            SoftwareList.AddRange(tmpAllLines)
+            IniLines.AddRange(tmpAllLines)
             Array.Clear(tmpAllLines, 0, tmpAllLines.Length)
 
-            For x As Integer = 0 To SoftwareList.Count - 1
+            For x As Integer = 0 To IniLines.Count - 1
                 ' InStr returns the match position, and any nonzero value counts as True. The
                 ' first matching line wins, so a later duplicate key is ignored.
-                If InStr(SoftwareList(x), "[" & ParameterName & "]=") Then
+                If InStr(IniLines(x), "[" & ParameterName & "]=") Then
                     ' "[" & name & "]=" is Len + 3 characters, so the value starts at position
                     ' Len + 4. For example, "[Path]=X" has a 4-letter name, so Mid starts at 8
                     ' and returns "X". This holds only when the key starts the line.
-                    strValue = Mid(SoftwareList(x), Len(ParameterName) + 4)
+                    strValue = Mid(IniLines(x), Len(ParameterName) + 4)
                     Exit For
                 End If
             Next
@@ -138,12 +138,12 @@ Public Class UpdateEditKeynotes
         ' The type name must match the full name exactly, case included, and the class needs a
         ' public parameterless constructor. CreateInstance returns Nothing when the type isn't
         ' found, and the next line then throws.
-        Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
+        Dim ObjInstance As Object = ObjAssembly.CreateInstance(strNamespace)
         ' Late-bound call to the tool's own Execute with the same three arguments. Its Result
         ' comes back boxed; CInt takes the integer value, which converts back to Result on
         ' return. The text the tool leaves in the message slot goes back to the caller.
         Dim args As Object() = {revit, message, elements}
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        Dim Ret As Integer = CInt(ObjInstance.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjInstance, args))
         message = CStr(args(1))
         Return Ret
     End Function
@@ -177,9 +177,9 @@ Public Class UpdateRefreshKeynoteDB
         FileRoutines.GetFileUpdates(assemblyPath, myNetworkDir)
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
-        Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
+        Dim ObjInstance As Object = ObjAssembly.CreateInstance(strNamespace)
         Dim args As Object() = {revit, message, elements}
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        Dim Ret As Integer = CInt(ObjInstance.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjInstance, args))
         message = CStr(args(1))
         Return Ret
     End Function
@@ -213,9 +213,9 @@ Public Class UpdateOpenProjectFolder
         FileRoutines.GetFileUpdates(assemblyPath, myNetworkDir)
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
-        Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
+        Dim ObjInstance As Object = ObjAssembly.CreateInstance(strNamespace)
         Dim args As Object() = {revit, message, elements}
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        Dim Ret As Integer = CInt(ObjInstance.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjInstance, args))
         message = CStr(args(1))
         Return Ret
     End Function
@@ -267,9 +267,9 @@ Public Class UpdatePowerSuite
         FileRoutines.GetFileUpdates(assemblyPath, myNetworkDir)
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
-        Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
+        Dim ObjInstance As Object = ObjAssembly.CreateInstance(strNamespace)
         Dim args As Object() = {revit, message, elements}
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        Dim Ret As Integer = CInt(ObjInstance.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjInstance, args))
         message = CStr(args(1))
         Return Ret
     End Function
@@ -303,9 +303,9 @@ Public Class UpdateRetrieveDBChanges
         FileRoutines.GetFileUpdates(assemblyPath, myNetworkDir)
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
-        Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
+        Dim ObjInstance As Object = ObjAssembly.CreateInstance(strNamespace)
         Dim args As Object() = {revit, message, elements}
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        Dim Ret As Integer = CInt(ObjInstance.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjInstance, args))
         message = CStr(args(1))
         Return Ret
     End Function
@@ -339,9 +339,9 @@ Public Class UpdateRemoveFromCkt
         FileRoutines.GetFileUpdates(assemblyPath, myNetworkDir)
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
-        Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
+        Dim ObjInstance As Object = ObjAssembly.CreateInstance(strNamespace)
         Dim args As Object() = {revit, message, elements}
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        Dim Ret As Integer = CInt(ObjInstance.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjInstance, args))
         message = CStr(args(1))
         Return Ret
     End Function
@@ -375,9 +375,9 @@ Public Class UpdateMergeCkts
         FileRoutines.GetFileUpdates(assemblyPath, myNetworkDir)
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
-        Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
+        Dim ObjInstance As Object = ObjAssembly.CreateInstance(strNamespace)
         Dim args As Object() = {revit, message, elements}
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        Dim Ret As Integer = CInt(ObjInstance.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjInstance, args))
         message = CStr(args(1))
         Return Ret
     End Function
@@ -411,9 +411,9 @@ Public Class UpdateWorksetMerge
         FileRoutines.GetFileUpdates(assemblyPath, myNetworkDir)
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
-        Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
+        Dim ObjInstance As Object = ObjAssembly.CreateInstance(strNamespace)
         Dim args As Object() = {revit, message, elements}
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        Dim Ret As Integer = CInt(ObjInstance.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjInstance, args))
         message = CStr(args(1))
         Return Ret
     End Function
@@ -446,9 +446,9 @@ Public Class UpdateSpaceAndZoneTools
         FileRoutines.GetFileUpdates(assemblyPath, myNetworkDir)
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
-        Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
+        Dim ObjInstance As Object = ObjAssembly.CreateInstance(strNamespace)
         Dim args As Object() = {revit, message, elements}
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        Dim Ret As Integer = CInt(ObjInstance.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjInstance, args))
         message = CStr(args(1))
         Return Ret
     End Function
@@ -481,9 +481,9 @@ Public Class UpdateRaytraceCopyWindows
         FileRoutines.GetFileUpdates(assemblyPath, myNetworkDir)
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
-        Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
+        Dim ObjInstance As Object = ObjAssembly.CreateInstance(strNamespace)
         Dim args As Object() = {revit, message, elements}
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        Dim Ret As Integer = CInt(ObjInstance.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjInstance, args))
         message = CStr(args(1))
         Return Ret
     End Function
@@ -503,7 +503,7 @@ Public Class UpdateLicenseInfo
     Public Function Execute(revit As ExternalCommandData, ByRef message As String, elements As ElementSet) As Autodesk.Revit.UI.Result Implements IExternalCommand.Execute
         ' Never assigned, so the default 0 (Result.Succeeded) is returned however the dialog
         ' closes.
-        Dim ctSuprtRes As Autodesk.Revit.UI.Result
+        Dim commandResult As Autodesk.Revit.UI.Result
 
         Dim myRFLicInfo As LicenseInfoForm
         myRFLicInfo = New LicenseInfoForm
@@ -511,7 +511,7 @@ Public Class UpdateLicenseInfo
         ' Modal; Execute continues only after the form is closed.
         myRFLicInfo.ShowDialog()
         myRFLicInfo.Dispose()
-        Return ctSuprtRes
+        Return commandResult
 
     End Function
 
@@ -530,14 +530,14 @@ Public Class ConfigureToolbar
     Public Function Execute(revit As ExternalCommandData, ByRef message As String, elements As ElementSet) As Autodesk.Revit.UI.Result Implements IExternalCommand.Execute
         ' Never assigned, so the default 0 (Result.Succeeded) is returned however the dialog
         ' closes.
-        Dim ctSuprtRes As Autodesk.Revit.UI.Result
+        Dim commandResult As Autodesk.Revit.UI.Result
 
         Dim myRFOptionsWindow As RFOptionsForm
         myRFOptionsWindow = New RFOptionsForm
 
         myRFOptionsWindow.ShowDialog()
         myRFOptionsWindow.Dispose()
-        Return ctSuprtRes
+        Return commandResult
 
     End Function
 End Class
@@ -568,9 +568,9 @@ Public Class UpdateReferenceDB
         FileRoutines.GetFileUpdates(assemblyPath, myNetworkDir)
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
-        Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
+        Dim ObjInstance As Object = ObjAssembly.CreateInstance(strNamespace)
         Dim args As Object() = {revit, message, elements}
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, args))
+        Dim Ret As Integer = CInt(ObjInstance.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjInstance, args))
         message = CStr(args(1))
         Return Ret
     End Function
@@ -604,10 +604,10 @@ Public Class UpdateMultiTagMechHex
         FileRoutines.GetFileUpdates(assemblyPath, myNetworkDir)
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
-        Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
+        Dim ObjInstance As Object = ObjAssembly.CreateInstance(strNamespace)
         ' "MechHex" replaces the caller's message argument, so this text is what the MultiTag
         ' tool receives in that slot.
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, New Object() {revit, "MechHex", elements}))
+        Dim Ret As Integer = CInt(ObjInstance.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjInstance, New Object() {revit, "MechHex", elements}))
         Return Ret
     End Function
 
@@ -639,9 +639,9 @@ Public Class UpdateMultiTagMechKey
         FileRoutines.GetFileUpdates(assemblyPath, myNetworkDir)
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
-        Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
+        Dim ObjInstance As Object = ObjAssembly.CreateInstance(strNamespace)
         ' "MechKey" is passed in the message slot in place of the caller's message.
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, New Object() {revit, "MechKey", elements}))
+        Dim Ret As Integer = CInt(ObjInstance.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjInstance, New Object() {revit, "MechKey", elements}))
         Return Ret
     End Function
 
@@ -673,9 +673,9 @@ Public Class UpdateMultiTagLight2
         FileRoutines.GetFileUpdates(assemblyPath, myNetworkDir)
 
         Dim ObjAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(assemblyPath)
-        Dim ObjType As Object = ObjAssembly.CreateInstance(strNamespace)
+        Dim ObjInstance As Object = ObjAssembly.CreateInstance(strNamespace)
         ' "Light2" is passed in the message slot in place of the caller's message.
-        Dim Ret As Integer = CInt(ObjType.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjType, New Object() {revit, "Light2", elements}))
+        Dim Ret As Integer = CInt(ObjInstance.GetType.InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, ObjInstance, New Object() {revit, "Light2", elements}))
         Return Ret
     End Function
 

@@ -15,7 +15,7 @@ Public Class Updateparametermodifier : Implements IExternalCommand
 
         Dim aNamespaceDotClass As String = "Revit.GARRILOR.parametermodifier" 'The name of this class. 
         Dim aDllName As String = GetType(Updateparametermodifier).Assembly.Location.Replace("2017Bridge.dll", "2017ParameterXfmr.dll")
-        Dim DLLtobeUpdatedlated2017templatecreator As String = GetType(Updateparametermodifier).Assembly.Location.Replace("2017Bridge.dll", "2017FormGraph.dll")
+        Dim formGraphDllName As String = GetType(Updateparametermodifier).Assembly.Location.Replace("2017Bridge.dll", "2017FormGraph.dll")
         Dim networkpath2017ParameterXfmr, networkpath2017FormGraph As String
         Dim anassembly As System.Reflection.Assembly
         Dim instance As New CommonRoutines()
@@ -23,7 +23,7 @@ Public Class Updateparametermodifier : Implements IExternalCommand
         networkpath2017FormGraph = instance.GetNetworkPathForDll("2017FormGraph.dll")
 
         FileRoutines.GetFileUpdates(aDllName, networkpath2017ParameterXfmr)
-        FileRoutines.GetFileUpdates(DLLtobeUpdatedlated2017templatecreator, networkpath2017FormGraph)
+        FileRoutines.GetFileUpdates(formGraphDllName, networkpath2017FormGraph)
 
         anassembly = System.Reflection.Assembly.LoadFrom(aDllName)
         Dim anObject = anassembly.CreateInstance(aNamespaceDotClass)
@@ -48,13 +48,13 @@ Public Class UpdateAshraeViewer : Implements IExternalCommand
     Public Function Execute(revit As ExternalCommandData, ByRef message As String, elements As ElementSet) As Autodesk.Revit.UI.Result Implements Autodesk.Revit.UI.IExternalCommand.Execute
         Dim aNamespaceDotClass As String = "ADNPlugin.Revit.RMEAshraeViewer.AshraeGraphicsCommand"
         Dim aDllName As String = GetType(UpdateAshraeViewer).Assembly.Location.Replace("2017Bridge.dll", "ADNPlugin-RMEAshraeViewer.dll")
-        Dim networkpath2017ParameterXfmr As String
+        Dim networkpathAshraeViewer As String
         Dim instance As New CommonRoutines()
-        networkpath2017ParameterXfmr = instance.GetNetworkPathForDll("ADNPlugin-RMEAshraeViewer.dll")
+        networkpathAshraeViewer = instance.GetNetworkPathForDll("ADNPlugin-RMEAshraeViewer.dll")
 
         If Not System.IO.File.Exists(aDllName) Then
             Try
-                FileCopy(networkpath2017ParameterXfmr, aDllName)
+                FileCopy(networkpathAshraeViewer, aDllName)
             Catch ex As Exception
                 'No copy to be had (off the network): the check below stops the command
             End Try
@@ -63,7 +63,7 @@ Public Class UpdateAshraeViewer : Implements IExternalCommand
 
         If System.IO.File.Exists(aDllName) Then
 
-            FileRoutines.GetFileUpdates(aDllName, networkpath2017ParameterXfmr)
+            FileRoutines.GetFileUpdates(aDllName, networkpathAshraeViewer)
 
             'if file exists, do the following code
 

@@ -21,20 +21,20 @@ Public Class UpdateMultiTagLight3
         Else
 #Region "Declarations"
             Dim namespaceAndClass As String = "Revit.GARRILOR.MultiTag"
-            Dim revitMethod As String = "Light3"
+            Dim toolMode As String = "Light3"
             Dim revitAssembly As String =
                                     GetType(UpdateMultiTagLight3).Assembly.Location.Replace("2017Bridge.dll",
                                     "2017AddIns.dll")
-            Dim AssignInTaskFolder As String
+            Dim networkDllPath As String
             Dim CommonRoutines As New CommonRoutines
-            AssignInTaskFolder = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
-            FileRoutines.GetFileUpdates(revitAssembly, AssignInTaskFolder)
+            networkDllPath = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
+            FileRoutines.GetFileUpdates(revitAssembly, networkDllPath)
             Dim hDll As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(revitAssembly)
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
-            Dim args As Object() = {revit, revitMethod, elements}
-            Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            Dim args As Object() = {revit, toolMode, elements}
+            Dim toolResult As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
 #End Region
-            Return en
+            Return toolResult
         End If
     End Function
 End Class
@@ -49,20 +49,20 @@ Public Class UpdateMultiTagLightTypeSwitch
         Else
 #Region "Declarations"
             Dim namespaceAndClass As String = "Revit.GARRILOR.MultiTag"
-            Dim revitMethod As String = "LightTypeSwitch"
+            Dim toolMode As String = "LightTypeSwitch"
             Dim revitAssembly As String =
                                     GetType(UpdateMultiTagLightTypeSwitch).Assembly.Location.Replace("2017Bridge.dll",
                                     "2017AddIns.dll")
-            Dim AssignInTaskFolder As String
+            Dim networkDllPath As String
             Dim CommonRoutines As New CommonRoutines
-            AssignInTaskFolder = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
-            FileRoutines.GetFileUpdates(revitAssembly, AssignInTaskFolder)
+            networkDllPath = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
+            FileRoutines.GetFileUpdates(revitAssembly, networkDllPath)
             Dim hDll As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(revitAssembly)
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
-            Dim args As Object() = {revit, revitMethod, elements}
-            Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            Dim args As Object() = {revit, toolMode, elements}
+            Dim toolResult As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
 #End Region
-            Return en
+            Return toolResult
         End If
     End Function
 End Class
@@ -77,20 +77,20 @@ Public Class UpdateMultiTagLightCktSwitch
         Else
 #Region "Declarations"
             Dim namespaceAndClass As String = "Revit.GARRILOR.MultiTag"
-            Dim revitMethod As String = "LightCktSwitch"
+            Dim toolMode As String = "LightCktSwitch"
             Dim revitAssembly As String =
                                     GetType(UpdateMultiTagLightCktSwitch).Assembly.Location.Replace("2017Bridge.dll",
                                     "2017AddIns.dll")
-            Dim AssignInTaskFolder As String
+            Dim networkDllPath As String
             Dim CommonRoutines As New CommonRoutines
-            AssignInTaskFolder = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
-            FileRoutines.GetFileUpdates(revitAssembly, AssignInTaskFolder)
+            networkDllPath = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
+            FileRoutines.GetFileUpdates(revitAssembly, networkDllPath)
             Dim hDll As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(revitAssembly)
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
-            Dim args As Object() = {revit, revitMethod, elements}
-            Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            Dim args As Object() = {revit, toolMode, elements}
+            Dim toolResult As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
 #End Region
-            Return en
+            Return toolResult
         End If
     End Function
 End Class
@@ -105,20 +105,20 @@ Public Class UpdateMultiTagLightType
         Else
 #Region "Declarations"
             Dim namespaceAndClass As String = "Revit.GARRILOR.MultiTag"
-            Dim revitMethod As String = "LightType"
+            Dim toolMode As String = "LightType"
             Dim revitAssembly As String =
                                     GetType(UpdateMultiTagLightType).Assembly.Location.Replace("2017Bridge.dll",
                                     "2017AddIns.dll")
-            Dim AssignInTaskFolder As String
+            Dim networkDllPath As String
             Dim CommonRoutines As New CommonRoutines
-            AssignInTaskFolder = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
-            FileRoutines.GetFileUpdates(revitAssembly, AssignInTaskFolder)
+            networkDllPath = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
+            FileRoutines.GetFileUpdates(revitAssembly, networkDllPath)
             Dim hDll As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(revitAssembly)
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
-            Dim args As Object() = {revit, revitMethod, elements}
-            Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            Dim args As Object() = {revit, toolMode, elements}
+            Dim toolResult As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
 #End Region
-            Return en
+            Return toolResult
         End If
     End Function
 End Class
@@ -133,20 +133,20 @@ Public Class UpdateCreate3DViews
         Else
 #Region "Declarations"
             Dim namespaceAndClass As String = "Revit.GARRILOR.Create3DViews"
-            Dim revitMethod As String = ""
+            Dim toolMode As String = ""
             Dim revitAssembly As String =
                                     GetType(UpdateCreate3DViews).Assembly.Location.Replace("2017Bridge.dll",
                                     "2017AddIns.dll")
-            Dim AssignInTaskFolder As String
+            Dim networkDllPath As String
             Dim CommonRoutines As New CommonRoutines
-            AssignInTaskFolder = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
-            FileRoutines.GetFileUpdates(revitAssembly, AssignInTaskFolder)
+            networkDllPath = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
+            FileRoutines.GetFileUpdates(revitAssembly, networkDllPath)
             Dim hDll As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(revitAssembly)
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
-            Dim args As Object() = {revit, revitMethod, elements}
-            Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            Dim args As Object() = {revit, toolMode, elements}
+            Dim toolResult As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
 #End Region
-            Return en
+            Return toolResult
         End If
     End Function
 End Class
@@ -161,20 +161,20 @@ Public Class UpdateCreate3DViewsLevelOnly
         Else
 #Region "Declarations"
             Dim namespaceAndClass As String = "Revit.GARRILOR.Create3DViews"
-            Dim revitMethod As String = "LevelOnly"
+            Dim toolMode As String = "LevelOnly"
             Dim revitAssembly As String =
                                     GetType(UpdateCreate3DViewsLevelOnly).Assembly.Location.Replace("2017Bridge.dll",
                                     "2017AddIns.dll")
-            Dim AssignInTaskFolder As String
+            Dim networkDllPath As String
             Dim CommonRoutines As New CommonRoutines
-            AssignInTaskFolder = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
-            FileRoutines.GetFileUpdates(revitAssembly, AssignInTaskFolder)
+            networkDllPath = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
+            FileRoutines.GetFileUpdates(revitAssembly, networkDllPath)
             Dim hDll As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(revitAssembly)
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
-            Dim args As Object() = {revit, revitMethod, elements}
-            Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            Dim args As Object() = {revit, toolMode, elements}
+            Dim toolResult As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
 #End Region
-            Return en
+            Return toolResult
         End If
     End Function
 End Class
@@ -189,20 +189,20 @@ Public Class UpdateCreate3DViewsDrawBox
         Else
 #Region "Declarations"
             Dim namespaceAndClass As String = "Revit.GARRILOR.Create3DViews"
-            Dim revitMethod As String = "DrawBox"
+            Dim toolMode As String = "DrawBox"
             Dim revitAssembly As String =
                                     GetType(UpdateCreate3DViewsDrawBox).Assembly.Location.Replace("2017Bridge.dll",
                                     "2017AddIns.dll")
-            Dim AssignInTaskFolder As String
+            Dim networkDllPath As String
             Dim CommonRoutines As New CommonRoutines
-            AssignInTaskFolder = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
-            FileRoutines.GetFileUpdates(revitAssembly, AssignInTaskFolder)
+            networkDllPath = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
+            FileRoutines.GetFileUpdates(revitAssembly, networkDllPath)
             Dim hDll As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(revitAssembly)
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
-            Dim args As Object() = {revit, revitMethod, elements}
-            Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            Dim args As Object() = {revit, toolMode, elements}
+            Dim toolResult As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
 #End Region
-            Return en
+            Return toolResult
         End If
     End Function
 End Class
@@ -217,20 +217,20 @@ Public Class UpdateCreate3DViewsSelectedItems
         Else
 #Region "Declarations"
             Dim namespaceAndClass As String = "Revit.GARRILOR.Create3DViews"
-            Dim revitMethod As String = "SelectedItems"
+            Dim toolMode As String = "SelectedItems"
             Dim revitAssembly As String =
                                     GetType(UpdateCreate3DViewsSelectedItems).Assembly.Location.Replace("2017Bridge.dll",
                                     "2017AddIns.dll")
-            Dim AssignInTaskFolder As String
+            Dim networkDllPath As String
             Dim CommonRoutines As New CommonRoutines
-            AssignInTaskFolder = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
-            FileRoutines.GetFileUpdates(revitAssembly, AssignInTaskFolder)
+            networkDllPath = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
+            FileRoutines.GetFileUpdates(revitAssembly, networkDllPath)
             Dim hDll As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(revitAssembly)
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
-            Dim args As Object() = {revit, revitMethod, elements}
-            Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            Dim args As Object() = {revit, toolMode, elements}
+            Dim toolResult As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
 #End Region
-            Return en
+            Return toolResult
         End If
     End Function
 End Class
@@ -245,20 +245,20 @@ Public Class UpdateCreate3DViewsCeiling
         Else
 #Region "Declarations"
             Dim namespaceAndClass As String = "Revit.GARRILOR.Create3DViews"
-            Dim revitMethod As String = "Ceiling"
+            Dim toolMode As String = "Ceiling"
             Dim revitAssembly As String =
                                     GetType(UpdateCreate3DViewsCeiling).Assembly.Location.Replace("2017Bridge.dll",
                                     "2017AddIns.dll")
-            Dim AssignInTaskFolder As String
+            Dim networkDllPath As String
             Dim CommonRoutines As New CommonRoutines
-            AssignInTaskFolder = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
-            FileRoutines.GetFileUpdates(revitAssembly, AssignInTaskFolder)
+            networkDllPath = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
+            FileRoutines.GetFileUpdates(revitAssembly, networkDllPath)
             Dim hDll As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(revitAssembly)
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
-            Dim args As Object() = {revit, revitMethod, elements}
-            Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            Dim args As Object() = {revit, toolMode, elements}
+            Dim toolResult As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
 #End Region
-            Return en
+            Return toolResult
         End If
     End Function
 End Class
@@ -276,17 +276,17 @@ Public Class UpdateShowSelection
             Dim revitAssembly As String =
                                     GetType(UpdateShowSelection).Assembly.Location.Replace("2017Bridge.dll",
                                     "2017AddIns.dll")
-            Dim AssignInTaskFolder As String
+            Dim networkDllPath As String
             Dim CommonRoutines As New CommonRoutines
-            AssignInTaskFolder = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
-            FileRoutines.GetFileUpdates(revitAssembly, AssignInTaskFolder)
+            networkDllPath = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
+            FileRoutines.GetFileUpdates(revitAssembly, networkDllPath)
             Dim hDll As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(revitAssembly)
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
             Dim args As Object() = {revit, message, elements}
-            Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            Dim toolResult As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
             message = CStr(args(1))
 #End Region
-            Return en
+            Return toolResult
         End If
     End Function
 End Class
@@ -304,17 +304,17 @@ Public Class UpdateCktNameAndRating
             Dim revitAssembly As String =
                                     GetType(UpdateCktNameAndRating).Assembly.Location.Replace("2017Bridge.dll",
                                     "2017AddIns.dll")
-            Dim AssignInTaskFolder As String
+            Dim networkDllPath As String
             Dim CommonRoutines As New CommonRoutines
-            AssignInTaskFolder = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
-            FileRoutines.GetFileUpdates(revitAssembly, AssignInTaskFolder)
+            networkDllPath = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
+            FileRoutines.GetFileUpdates(revitAssembly, networkDllPath)
             Dim hDll As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(revitAssembly)
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
             Dim args As Object() = {revit, message, elements}
-            Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            Dim toolResult As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
             message = CStr(args(1))
 #End Region
-            Return en
+            Return toolResult
         End If
     End Function
 End Class
@@ -329,20 +329,20 @@ Public Class UpdateFamilyParamScheduler
         Else
 #Region "Declarations"
             Dim namespaceAndClass As String = "Revit.GARRILOR.FamilyParamScheduler"
-            Dim revitMethod As String = "RFProjects"
+            Dim toolMode As String = "RFProjects"
             Dim revitAssembly As String =
                                     GetType(UpdateFamilyParamScheduler).Assembly.Location.Replace("2017Bridge.dll",
                                     "2017AddIns.dll")
-            Dim AssignInTaskFolder As String
+            Dim networkDllPath As String
             Dim CommonRoutines As New CommonRoutines
-            AssignInTaskFolder = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
-            FileRoutines.GetFileUpdates(revitAssembly, AssignInTaskFolder)
+            networkDllPath = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
+            FileRoutines.GetFileUpdates(revitAssembly, networkDllPath)
             Dim hDll As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(revitAssembly)
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
-            Dim args As Object() = {revit, revitMethod, elements}
-            Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            Dim args As Object() = {revit, toolMode, elements}
+            Dim toolResult As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
 #End Region
-            Return en
+            Return toolResult
         End If
     End Function
 End Class
@@ -359,16 +359,16 @@ Public Class UpdateFamilyParamScheduler2
             Dim revitAssembly As String =
                                     GetType(UpdateFamilyParamScheduler2).Assembly.Location.Replace("2017Bridge.dll",
                                     "2017AddIns.dll")
-            Dim AssignInTaskFolder As String
+            Dim networkDllPath As String
             Dim CommonRoutines As New CommonRoutines
-            AssignInTaskFolder = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
-            FileRoutines.GetFileUpdates(revitAssembly, AssignInTaskFolder)
+            networkDllPath = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
+            FileRoutines.GetFileUpdates(revitAssembly, networkDllPath)
             Dim hDll As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(revitAssembly)
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
             Dim args As Object() = {revitApp}
-            Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            Dim toolResult As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
 #End Region
-            Return en
+            Return toolResult
         End If
     End Function
 End Class
@@ -386,17 +386,17 @@ Public Class UpdateFreeMove
             Dim revitAssembly As String =
                                     GetType(UpdateFreeMove).Assembly.Location.Replace("2017Bridge.dll",
                                     "2017AddIns.dll")
-            Dim AssignInTaskFolder As String
+            Dim networkDllPath As String
             Dim CommonRoutines As New CommonRoutines
-            AssignInTaskFolder = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
-            FileRoutines.GetFileUpdates(revitAssembly, AssignInTaskFolder)
+            networkDllPath = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
+            FileRoutines.GetFileUpdates(revitAssembly, networkDllPath)
             Dim hDll As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(revitAssembly)
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
             Dim args As Object() = {revit, message, elements}
-            Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            Dim toolResult As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
             message = CStr(args(1))
 #End Region
-            Return en
+            Return toolResult
         End If
     End Function
 End Class
@@ -414,17 +414,17 @@ Public Class UpdateCircuitTagForSchedule
             Dim revitAssembly As String =
                                     GetType(UpdateCircuitTagForSchedule).Assembly.Location.Replace("2017Bridge.dll",
                                     "2017AddIns.dll")
-            Dim AssignInTaskFolder As String
+            Dim networkDllPath As String
             Dim CommonRoutines As New CommonRoutines
-            AssignInTaskFolder = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
-            FileRoutines.GetFileUpdates(revitAssembly, AssignInTaskFolder)
+            networkDllPath = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
+            FileRoutines.GetFileUpdates(revitAssembly, networkDllPath)
             Dim hDll As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(revitAssembly)
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
             Dim args As Object() = {revit, message, elements}
-            Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            Dim toolResult As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
             message = CStr(args(1))
 #End Region
-            Return en
+            Return toolResult
         End If
     End Function
 End Class
@@ -442,17 +442,17 @@ Public Class UpdateRaytraceMoveToClosestWall
             Dim revitAssembly As String =
                                     GetType(UpdateRaytraceMoveToClosestWall).Assembly.Location.Replace("2017Bridge.dll",
                                     "2017AddIns.dll")
-            Dim AssignInTaskFolder As String
+            Dim networkDllPath As String
             Dim CommonRoutines As New CommonRoutines
-            AssignInTaskFolder = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
-            FileRoutines.GetFileUpdates(revitAssembly, AssignInTaskFolder)
+            networkDllPath = CommonRoutines.GetNetworkPathForDll("2017AddIns.dll")
+            FileRoutines.GetFileUpdates(revitAssembly, networkDllPath)
             Dim hDll As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(revitAssembly)
             Dim hInstance As Object = hDll.CreateInstance(namespaceAndClass)
             Dim args As Object() = {revit, message, elements}
-            Dim en As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
+            Dim toolResult As Result = hInstance.[GetType]().InvokeMember("Execute", System.Reflection.BindingFlags.InvokeMethod, Nothing, hInstance, args)
             message = CStr(args(1))
 #End Region
-            Return en
+            Return toolResult
         End If
     End Function
 End Class

@@ -157,7 +157,7 @@ Public Class UpdateCreateViewsAndSheets
         Dim inquiry As Int32 = FileRoutines.GetInquiry()
         If inquiry = 3 Then Return Nothing
         Dim className As String = "Revit.GARRILOR.CreateViewsAndSheets"
-        Dim bridge2017Path As String = GetType(UpdateOtherTool2).Assembly.Location
+        Dim bridge2017Path As String = GetType(UpdateCreateViewsAndSheets).Assembly.Location
         Dim fileName As String = "2017AddIns.dll"
         Dim updatePath As String = bridge2017Path.Replace("2017Bridge.dll", fileName)
         Dim networkDllFilePath As String
@@ -342,7 +342,7 @@ Public Class UpdateCADLineWeightFile
         Dim inquiry As Int32 = FileRoutines.GetInquiry()
         If inquiry = 3 Then Return Nothing
         Dim className As String = "Revit.GARRILOR.CADLineWeightFile"
-        Dim bridge2017Path As String = GetType(UpdateOtherTool2).Assembly.Location
+        Dim bridge2017Path As String = GetType(UpdateCADLineWeightFile).Assembly.Location
         Dim fileName As String = "2017AddIns.dll"
         Dim updatePath As String = bridge2017Path.Replace("2017Bridge.dll", fileName)
         Dim networkDllFilePath As String
@@ -378,7 +378,7 @@ Public Class UpdateElecFixtureCktTagger
         Dim inquiry As Int32 = FileRoutines.GetInquiry()
         If inquiry = 3 Then Return Nothing
         Dim className As String = "Revit.GARRILOR.ElecFixtureCktTagger"
-        Dim bridge2017Path As String = GetType(UpdateOtherTool2).Assembly.Location
+        Dim bridge2017Path As String = GetType(UpdateElecFixtureCktTagger).Assembly.Location
         Dim fileName As String = "2017AddIns.dll"
         Dim updatePath As String = bridge2017Path.Replace("2017Bridge.dll", fileName)
         Dim networkDllFilePath As String
@@ -528,7 +528,7 @@ Public Class UpdateAHUWizard
         Dim className As String = "Revit.GARRILOR.AHUWizard"
         Dim bridge2017Path1 As String = GetType(UpdateAHUWizard).Assembly.Location
         Dim bridge2017Path2 As String = GetType(UpdateAHUWizard).Assembly.Location
-        Dim bridge2017Path3 As String = GetType(Updateparametermodifier).Assembly.Location
+        Dim bridge2017Path3 As String = GetType(UpdateAHUWizard).Assembly.Location
         Dim fileName1 As String = "2017AddIns.dll"
         Dim fileName2 As String = "2017AHUCreator.dll"
         Dim fileName3 As String = "2017FormGraph.dll"
