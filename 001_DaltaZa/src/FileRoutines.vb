@@ -7,11 +7,11 @@ Module FileRoutines
         Dim returnThis As String
         returnThis = ""
         If Dir(INIPathToRead) <> "" Then
-            Dim sinirtext As Array
+            Dim fileLines As Array
             Dim lines As New List(Of String)
-            sinirtext = File.ReadAllLines(INIPathToRead)
-            lines.AddRange(sinirtext)
-            Array.Clear(sinirtext, 0, sinirtext.Length)
+            fileLines = File.ReadAllLines(INIPathToRead)
+            lines.AddRange(fileLines)
+            Array.Clear(fileLines, 0, fileLines.Length)
             For i As Integer = 0 To lines.Count - 1
                 If InStr(lines(i), "[" & ParameterName & "]" & "=") <> 0 Then
                     returnThis = Mid(lines(i), Len(ParameterName) + 4)
