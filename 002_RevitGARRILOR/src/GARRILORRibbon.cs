@@ -81,17 +81,17 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
             string userpath = null;
             userpath = System.Environment.GetFolderPath(Environment.SpecialFolder.Personal);
 
-            string prpXfmrversion = null;
-            string familyschedversion = null;
-            string localribbonbridgeversion = null;
-            string formgraphversion = null;
+            string localxfmrversion = null;
+            string localaddinsversion = null;
+            string localbridgeversion = null;
+            string localformgraphversion = null;
             string localribbonversion = null;
 
-            string pRPversion = null;
-            string fSCversion = null;
-            string ribbrigversion = null;
-            string frmgrfversion = null;
-            string ribbversion = null;
+            string webxfmrversion = null;
+            string webaddinsversion = null;
+            string webbridgeversion = null;
+            string webformgraphversion = null;
+            string webribbonversion = null;
 
             string foldpath = null;
             foldpath = userpath + "\\RFTools Files\\Updates\\";
@@ -101,19 +101,19 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
             filepath = foldpath + "Updates" + VersionYear + ".ini";
             if (System.IO.File.Exists(filepath) == true)
             {
-                 prpXfmrversion = ReadValueFromIni(VersionYear + "ParameterXfmr", filepath);
-                 familyschedversion = ReadValueFromIni(VersionYear + "AddIns", filepath);
-                 localribbonbridgeversion = ReadValueFromIni(VersionYear + "Bridge", filepath);
-                 formgraphversion = ReadValueFromIni(VersionYear + "FormGraph", filepath);
+                 localxfmrversion = ReadValueFromIni(VersionYear + "ParameterXfmr", filepath);
+                 localaddinsversion = ReadValueFromIni(VersionYear + "AddIns", filepath);
+                 localbridgeversion = ReadValueFromIni(VersionYear + "Bridge", filepath);
+                 localformgraphversion = ReadValueFromIni(VersionYear + "FormGraph", filepath);
                  localribbonversion = ReadValueFromIni(VersionYear + "Ribbon", filepath);
             }
             else
             {
                 FileRoutines.CreateNewUpdateIni();
-                prpXfmrversion = ReadValueFromIni(VersionYear + "ParameterXfmr", filepath);
-                familyschedversion = ReadValueFromIni(VersionYear + "AddIns", filepath);
-                localribbonbridgeversion = ReadValueFromIni(VersionYear + "Bridge", filepath);
-                formgraphversion = ReadValueFromIni(VersionYear + "FormGraph", filepath);
+                localxfmrversion = ReadValueFromIni(VersionYear + "ParameterXfmr", filepath);
+                localaddinsversion = ReadValueFromIni(VersionYear + "AddIns", filepath);
+                localbridgeversion = ReadValueFromIni(VersionYear + "Bridge", filepath);
+                localformgraphversion = ReadValueFromIni(VersionYear + "FormGraph", filepath);
                 localribbonversion = ReadValueFromIni(VersionYear + "Ribbon", filepath);
             }
 
@@ -132,54 +132,53 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
             }
             if (File.Exists(updatepath) == true)
             {
-                pRPversion = ReadValueFromIni(VersionYear + "ParameterXfmr", updatepath);
-                fSCversion = ReadValueFromIni(VersionYear + "AddIns", updatepath);
-                ribbrigversion = ReadValueFromIni(VersionYear + "Bridge", updatepath);
-                frmgrfversion = ReadValueFromIni(VersionYear + "FormGraph", updatepath);
-                ribbversion = ReadValueFromIni(VersionYear + "Ribbon", updatepath);
+                webxfmrversion = ReadValueFromIni(VersionYear + "ParameterXfmr", updatepath);
+                webaddinsversion = ReadValueFromIni(VersionYear + "AddIns", updatepath);
+                webbridgeversion = ReadValueFromIni(VersionYear + "Bridge", updatepath);
+                webformgraphversion = ReadValueFromIni(VersionYear + "FormGraph", updatepath);
+                webribbonversion = ReadValueFromIni(VersionYear + "Ribbon", updatepath);
             }
             else
             {
-                pRPversion = "1.0.2.04";
-                fSCversion = "1.0.2.04";
-                ribbrigversion = "1.0.2.02";
-                frmgrfversion = "1.0.2.00";
-                ribbversion = "1.0.2.01";
+                webxfmrversion = "1.0.2.04";
+                webaddinsversion = "1.0.2.04";
+                webbridgeversion = "1.0.2.02";
+                webformgraphversion = "1.0.2.00";
+                webribbonversion = "1.0.2.01";
             }
 
             string[] updatesneeded;
             updatesneeded = null;
             Array.Resize(ref updatesneeded, 1);
             Int32 updatesneededcount = 0;
-            updatesneededcount = 0;
 
             //COMPARE VALUES
-            if (FileRoutines.IsNewerVersion(pRPversion, prpXfmrversion))
+            if (FileRoutines.IsNewerVersion(webxfmrversion, localxfmrversion))
             {
                 Array.Resize(ref updatesneeded, updatesneededcount + 1);
                 updatesneeded[updatesneededcount] = VersionYear + "ParameterXfmr.dll";
                 updatesneededcount = updatesneededcount + 1;
             }
-            if (FileRoutines.IsNewerVersion(fSCversion, familyschedversion))
+            if (FileRoutines.IsNewerVersion(webaddinsversion, localaddinsversion))
             {
                 Array.Resize(ref updatesneeded, updatesneededcount + 1);
                 updatesneeded[updatesneededcount] = VersionYear + "AddIns.dll";
                 updatesneededcount = updatesneededcount + 1;
             }
-            if (FileRoutines.IsNewerVersion(ribbrigversion, localribbonbridgeversion))
+            if (FileRoutines.IsNewerVersion(webbridgeversion, localbridgeversion))
             {
                 Array.Resize(ref updatesneeded, updatesneededcount + 1);
                 updatesneeded[updatesneededcount] = VersionYear + "Bridge.dll";
                 updatesneededcount = updatesneededcount + 1;
             }
-            if (FileRoutines.IsNewerVersion(frmgrfversion, formgraphversion))
+            if (FileRoutines.IsNewerVersion(webformgraphversion, localformgraphversion))
             {
                 Array.Resize(ref updatesneeded, updatesneededcount + 1);
                 updatesneeded[updatesneededcount] = VersionYear + "FormGraph.dll";
                 updatesneededcount = updatesneededcount + 1;
             }
             Boolean MakeRibbonUpdate = false;
-            if (FileRoutines.IsNewerVersion(ribbversion, localribbonversion))
+            if (FileRoutines.IsNewerVersion(webribbonversion, localribbonversion))
             {
                 Array.Resize(ref updatesneeded, updatesneededcount + 1);
                 updatesneeded[updatesneededcount] = VersionYear + "Ribbon.dll";
@@ -264,8 +263,8 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
     private void CreateGARRILORRibbon(UIControlledApplication application)
     {
         //CONTEXTUAL HELP FOR TOOLS
-        string helpmessage = GetType().Assembly.Location.Replace(VersionYear + "Ribbon.dll", "Help/ZenvarexToolsForRevit" + VersionYear + "Help.htm");
-        ContextualHelp mytoolhelp = new ContextualHelp(ContextualHelpType.Url, helpmessage);
+        string helpfilepath = GetType().Assembly.Location.Replace(VersionYear + "Ribbon.dll", "Help/ZenvarexToolsForRevit" + VersionYear + "Help.htm");
+        ContextualHelp mytoolhelp = new ContextualHelp(ContextualHelpType.Url, helpfilepath);
 
         //SUPPORTED CURRENT REVIT VERSIONS
         if (application.ControlledApplication.VersionNumber != VersionYear)
@@ -275,9 +274,7 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
         else
         {
             bool GarnetraGarrilor = false;
-            bool bShowContextualHelp = false;
-            GarnetraGarrilor = false;
-            bShowContextualHelp = true;
+            bool bShowContextualHelp = true;
 
             //NETWORK LOCATION DETECTION
             string userpath = null;
@@ -289,7 +286,7 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
             {
                 Directory.CreateDirectory(myiniPath);
             }
-            catch (Exception exception_dir)
+            catch (Exception)
             {
                 // user can't write to c:\, giving up
             }
@@ -610,12 +607,12 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
                     RTRayCastElementCreator.Image = LoadBitmap(Properties.Resources.RaytraceCreator16);
                     if (bShowContextualHelp) { RTRayCastElementCreator.SetContextualHelp(mytoolhelp); }
 
-                    PushButton RTRayCastElementCopyWindos = RTpull2button.AddPushButton(new PushButtonData(
+                    PushButton RTRayCastElementCopyWindows = RTpull2button.AddPushButton(new PushButtonData(
                         "RayCastElementCopy", "Ray Cast Element Copy: Windows", rcLoc, "Revit.GARRILOR.UpdateRaytraceCopyWindows"));
-                    RTRayCastElementCopyWindos.ToolTip = @"Energy Modeling Tool: Copy windows from linked model to walls in current model.";
-                    RTRayCastElementCopyWindos.LargeImage = LoadBitmap(Properties.Resources.CopyWindows32);
-                    RTRayCastElementCopyWindos.Image = LoadBitmap(Properties.Resources.CopyWindows16);
-                    if (bShowContextualHelp) { RTRayCastElementCopyWindos.SetContextualHelp(mytoolhelp); }
+                    RTRayCastElementCopyWindows.ToolTip = @"Energy Modeling Tool: Copy windows from linked model to walls in current model.";
+                    RTRayCastElementCopyWindows.LargeImage = LoadBitmap(Properties.Resources.CopyWindows32);
+                    RTRayCastElementCopyWindows.Image = LoadBitmap(Properties.Resources.CopyWindows16);
+                    if (bShowContextualHelp) { RTRayCastElementCopyWindows.SetContextualHelp(mytoolhelp); }
                 }
 
             }
@@ -795,8 +792,8 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
             /////////////SETTINGS & SUPPORT PANEL
             if (bShowContextualHelp)
             {
-                string MyOhterToolsPanelText = "Settings";
-                RibbonPanel myotherpanel = application.CreateRibbonPanel(mytoolname, MyOhterToolsPanelText);
+                string MyOtherToolsPanelText = "Settings";
+                RibbonPanel myotherpanel = application.CreateRibbonPanel(mytoolname, MyOtherToolsPanelText);
 
                 //UPDATESS
                 if (bShowUpdates)
@@ -855,11 +852,11 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
 
     public void CheckRibbonUpdates()
     {
-        DateTime lastupdaterun;
-        lastupdaterun = new DateTime();
+        DateTime networkfiletime;
+        networkfiletime = new DateTime();
 
-        DateTime mycurrentexepath;
-        mycurrentexepath = new DateTime();
+        DateTime localfiletime;
+        localfiletime = new DateTime();
 
         string assemblypath = null;
         string networkpath = null;
@@ -912,10 +909,10 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
 
             if (File.Exists(sCurrentExePath) && File.Exists(sNetworkExePath))
             {
-                mycurrentexepath = File.GetLastWriteTime(sCurrentExePath);
-                lastupdaterun = File.GetLastWriteTime(sNetworkExePath);
+                localfiletime = File.GetLastWriteTime(sCurrentExePath);
+                networkfiletime = File.GetLastWriteTime(sNetworkExePath);
 
-                switch (DateTime.Compare(mycurrentexepath, lastupdaterun))
+                switch (DateTime.Compare(localfiletime, networkfiletime))
                 {
                     case -1: //NEWER VERSION
                         System.IO.File.Copy(sNetworkExePath, sCurrentExePath, overwrite: true);
@@ -942,11 +939,11 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
                 assemblypath = foldpath2 + "Contents\\" + VersionYear + "Ribbon.dll";
                 networkpath = checkstring + VersionYear + "Ribbon.dll";
 
-                mycurrentexepath = File.GetLastWriteTime(assemblypath);
+                localfiletime = File.GetLastWriteTime(assemblypath);
                 if (File.Exists(networkpath))
                 {
-                    lastupdaterun = File.GetLastWriteTime(networkpath);
-                    switch (DateTime.Compare(mycurrentexepath, lastupdaterun))
+                    networkfiletime = File.GetLastWriteTime(networkpath);
+                    switch (DateTime.Compare(localfiletime, networkfiletime))
                     {
                         case -1: //NEWER VERSION
                             Process updatecheck = new Process();
@@ -966,11 +963,11 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
                 assemblypath = foldpath2 + "Contents\\" + VersionYear + "Bridge.dll";
                 networkpath = checkstring + VersionYear + "Bridge.dll";
 
-                mycurrentexepath = File.GetLastWriteTime(assemblypath);
+                localfiletime = File.GetLastWriteTime(assemblypath);
                 if (File.Exists(networkpath))
                 {
-                    lastupdaterun = File.GetLastWriteTime(networkpath);
-                    switch (DateTime.Compare(mycurrentexepath, lastupdaterun))
+                    networkfiletime = File.GetLastWriteTime(networkpath);
+                    switch (DateTime.Compare(localfiletime, networkfiletime))
                     {
                         case -1: //NEWER VERSION
                             Process updatecheck2 = new Process();
@@ -1033,12 +1030,11 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
 
         if (!string.IsNullOrEmpty(Microsoft.VisualBasic.FileSystem.Dir(INIPathToRead, Microsoft.VisualBasic.FileAttribute.Normal)))
         {
-            Array filelines = null;
+            string[] filelines = null;
             List<string> filelineslist = new List<string>();
 
             filelines = System.IO.File.ReadAllLines(INIPathToRead);
-            IEnumerable<string> enumerablelines = filelines as IEnumerable<string>;
-            filelineslist.AddRange(enumerablelines);
+            filelineslist.AddRange(filelines);
             Array.Clear(filelines, 0, filelines.Length);
 
             Int32 filelineslistmax;
@@ -1060,19 +1056,17 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
 
     public static Boolean WriteorCreateValueAndIni(string IniFilePath, string ParameterName, string ValueToWrite)
     {
-        Array filelines = null;
+        string[] filelines = null;
         List<string> filelineslist = new List<string>();
         if (File.Exists(IniFilePath))
         {
             filelines = System.IO.File.ReadAllLines(IniFilePath);
-            filelineslist.AddRange(filelines as IEnumerable<string>);
+            filelineslist.AddRange(filelines);
             Array.Clear(filelines, 0, filelines.Length);
 
             Int32 i;
             Int32 myparameterline;
             myparameterline = -1;
-            Int32 count = 0;
-            count = 0;
 
             for (i = 0; i <= filelineslist.Count - 1; i++)
             {
@@ -1090,24 +1084,16 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
             {
                 filelineslist[myparameterline] = "[" + ParameterName + "]=" + ValueToWrite;
             }
-            filelines = filelineslist.ToArray();
-            IEnumerable<string> enumerablelines = null;
-            enumerablelines = filelines as IEnumerable<string>;
-
             //UNICODE SO FILE PATHS WITH NON LATIN CHARS ARE NOT CORRUPTED
-            File.WriteAllLines(IniFilePath, enumerablelines, System.Text.Encoding.Unicode);
+            File.WriteAllLines(IniFilePath, filelineslist, System.Text.Encoding.Unicode);
             return true;
         }
         else
         {
             filelineslist.Add("[" + ParameterName + "]=" + ValueToWrite);
-            filelines = filelineslist.ToArray();
-
-            IEnumerable<string> enumerablelines = null;
-            enumerablelines = filelines as IEnumerable<string>;
 
             //UNICODE SO FILE PATHS WITH NON LATIN CHARS ARE NOT CORRUPTED
-            File.WriteAllLines(IniFilePath, enumerablelines, System.Text.Encoding.Unicode);
+            File.WriteAllLines(IniFilePath, filelineslist, System.Text.Encoding.Unicode);
 
             return true;
         }
