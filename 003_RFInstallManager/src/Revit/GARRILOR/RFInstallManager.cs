@@ -32,36 +32,35 @@ namespace Revit.GARRILOR
                 // Only the array is cleared; its lines were already copied into ListOfLines.
                 Array.Clear(Lines, 0, Lines.Length);
                 int i;
-                int IndicesOfParameterToFind;
+                int IndexOfParameterToFind;
 
               //Find parameter to replace      
-              IndicesOfParameterToFind = -1;
+              IndexOfParameterToFind = -1;
                 for (i = 0; i <= ListOfLines.Count - 1; i++)
                 {
                     // The key is matched anywhere in the line, so a line containing "[Name]="
                     // after other text also counts; only the first matching line is replaced.
                     if (ListOfLines[i].Contains("[" + ParameterName + "]="))
                     {
-                        IndicesOfParameterToFind = i;
+                        IndexOfParameterToFind = i;
                         break;
                     }
                 }
                 // If no line holds the key, the entry is appended as the new last line.
-                if (IndicesOfParameterToFind == -1)
+                if (IndexOfParameterToFind == -1)
                 {
                     ListOfLines.Insert(ListOfLines.Count, "[" + ParameterName + "]=" + ValueToWrite);
                 }
                 else
                 {
-                    ListOfLines[IndicesOfParameterToFind] = "[" + ParameterName + "]=" + ValueToWrite;
+                    ListOfLines[IndexOfParameterToFind] = "[" + ParameterName + "]=" + ValueToWrite;
                 }
 
                 Lines = ListOfLines.ToArray();
 
-                System.Collections.Generic.IEnumerable<string> LinesIEnum = Lines as System.Collections.Generic.IEnumerable<string>;
                 // The whole file is rewritten as UTF-16, so all existing lines are kept but
                 // re-encoded, with the entry stored as "[Name]=Value".
-                File.WriteAllLines(IniFilePath, LinesIEnum, System.Text.Encoding.Unicode);
+                File.WriteAllLines(IniFilePath, Lines, System.Text.Encoding.Unicode);
 
             }
             else
@@ -69,8 +68,7 @@ namespace Revit.GARRILOR
                 ListOfLines.Add("[" + ParameterName + "]=" + ValueToWrite);
                 Lines = ListOfLines.ToArray();
 
-                System.Collections.Generic.IEnumerable<string> LinesIEnum = Lines as System.Collections.Generic.IEnumerable<string>;
-                File.WriteAllLines(IniFilePath, LinesIEnum, System.Text.Encoding.Unicode);
+                File.WriteAllLines(IniFilePath, Lines, System.Text.Encoding.Unicode);
 
             }
          
@@ -78,7 +76,7 @@ namespace Revit.GARRILOR
     }
 
 
-    // Attributes for hte Manager class
+    // Attributes for the Manager class
     [Transaction(TransactionMode.Manual)]
     [Regeneration(RegenerationOption.Manual)]
     [Journaling(JournalingMode.NoCommandData)]
@@ -195,7 +193,7 @@ namespace Revit.GARRILOR
 
                 // The settings flag is written last, so it is only set if every file above was
                 // written without an exception.
-                FileRoutines.WriteorCreateValueAndIni(RFToolsDirectory + @"RFSettings.ini", "CreatedByInstallManager2017", "True");
+                FileRoutines.WriteorCreateValueAndIni(RFToolsDirectory + @"RFSettings.ini", "CreatedByInstallManager" + VersionYear, "True");
             }
             catch (Exception ex)
             {
