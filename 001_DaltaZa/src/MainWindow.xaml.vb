@@ -273,7 +273,7 @@ NewAttempt:
 
                 If Not UseAlternateMethod Then
                     'Try to open the files just to check for access.  If the user already (successfully) ran the alternate method, break out of this loop.
-                    If File.Exists(DocPath & "\RFTools Files\Updates\2017UpdatedLibraries\2017Bridge.dll") Or File.Exists("C:\RFTools\2017UpdatedLibraries\2017Bridge.dll") Then
+                    If File.Exists(DocPath & "\RFTools Files\Updates\" & VersionYear & "UpdatedLibraries\" & VersionYear & "Bridge.dll") Or File.Exists("C:\RFTools\" & VersionYear & "UpdatedLibraries\" & VersionYear & "Bridge.dll") Then
                         UseAlternateMethod = True
                         GoTo NewAttempt
                     End If
@@ -342,7 +342,7 @@ NewAttempt:
                 'Create needed folders
                 Try
                     My.Computer.FileSystem.CreateDirectory(CurrentInstallFolder)
-                    If UseAlternateMethod Then My.Computer.FileSystem.CreateDirectory(DocPath & "\RFTools Files\Updates\2017UpdatedLibraries\")
+                    If UseAlternateMethod Then My.Computer.FileSystem.CreateDirectory(DocPath & "\RFTools Files\Updates\" & VersionYear & "UpdatedLibraries\")
                 Catch ex As Exception
                 End Try
 
@@ -353,7 +353,7 @@ RetryFileAccess:
                     Me.Dispatcher.BeginInvoke(New UpdateUIDelegate(AddressOf UpdateUI))
 
                     Dim FileDestination As String = CurrentInstallFolder & aFile
-                    If (UseAlternateMethod Or File.Exists(DocPath & "\RFTools Files\Updates\2017UpdatedLibraries\" & aFile)) AndAlso Not aFile.Contains("2017Ribbon") Then FileDestination = DocPath & "\RFTools Files\Updates\2017UpdatedLibraries\" & aFile
+                    If (UseAlternateMethod Or File.Exists(DocPath & "\RFTools Files\Updates\" & VersionYear & "UpdatedLibraries\" & aFile)) AndAlso Not aFile.Contains(VersionYear & "Ribbon") Then FileDestination = DocPath & "\RFTools Files\Updates\" & VersionYear & "UpdatedLibraries\" & aFile
                     If System.IO.File.Exists(FileDestination) Or UseAlternateMethod Then
                         Dim SecondAttempt As Boolean = False
                         Try
@@ -364,7 +364,7 @@ RetryFileAccess:
                         Catch ex As Exception
                             'Catch the first attempt to work with the file.  Try to use the alternate file save method if we can.
                             If TypeOf ex Is UnauthorizedAccessException Then
-                                If (Not UseAlternateMethod) And Not (aFile.Contains("2017Ribbon")) Then
+                                If (Not UseAlternateMethod) And Not (aFile.Contains(VersionYear & "Ribbon")) Then
                                     'This will retry the downloading process, this time using the DOC folder
                                     UseAlternateMethod = True
                                     GoTo NewAttempt
@@ -403,7 +403,7 @@ RetryFileAccess:
                                 If Not QuietInstall Then MsgBox("Failed to update using the default method.  This could be caused by lack of admin privileges.  The updater will now attempt the update using an alternate method.", , "Update Alternate Method") 'Visual indicator of this change in method
                                 GoTo NewAttempt
                             Else
-                                If aFile.Contains("2017Ribbon") Then
+                                If aFile.Contains(VersionYear & "Ribbon") Then
                                     If Not SuppressRibbonErrors Then
                                         If Not QuietInstall Then
                                             MsgBox("Tools have been updated, but the ribbon interface has not.  You may need administrator privileges to update this file." + vbCrLf + vbCrLf +
