@@ -986,9 +986,9 @@ public class GARRILORRibbon : Autodesk.Revit.UI.IExternalApplication
         }
         else
         {
-            string updatefound = null;
-            updatefound = "C:\\Revit\\Common\\FilePaths.ini";
-            if (System.IO.File.Exists(updatefound))
+            string filepathsini = null;
+            filepathsini = "C:\\Revit\\Common\\FilePaths.ini";
+            if (System.IO.File.Exists(filepathsini))
             {
                 try
                 {
