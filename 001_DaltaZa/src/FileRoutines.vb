@@ -47,20 +47,18 @@ Module FileRoutines
         Dim lines As New List(Of String)
         If File.Exists(IniFile) Then
             lines.AddRange(File.ReadAllLines(IniFile))
-            Dim IndexOfParameter As Integer = -1
-            For i As Integer = 0 To lines.Count - 1
-                If lines(i).Contains("[" & ParameterName & "]=") Then
-                    IndexOfParameter = i
-                    Exit For
-                End If
-            Next
-            If IndexOfParameter = -1 Then
-                lines.Add("[" & ParameterName & "]=" & Value)
-            Else
-                lines(IndexOfParameter) = "[" & ParameterName & "]=" & Value
+        End If
+        Dim IndexOfParameter As Integer = -1
+        For i As Integer = 0 To lines.Count - 1
+            If lines(i).Contains("[" & ParameterName & "]=") Then
+                IndexOfParameter = i
+                Exit For
             End If
-        Else
+        Next
+        If IndexOfParameter = -1 Then
             lines.Add("[" & ParameterName & "]=" & Value)
+        Else
+            lines(IndexOfParameter) = "[" & ParameterName & "]=" & Value
         End If
         File.WriteAllLines(IniFile, lines, System.Text.Encoding.Unicode)
     End Sub

@@ -273,7 +273,7 @@ NewAttempt:
 
                 If Not UseAlternateMethod Then
                     'Try to open the files just to check for access.  If the user already (successfully) ran the alternate method, break out of this loop.
-                    If File.Exists(DocPath & "\RFTools Files\Updates\" & VersionYear & "UpdatedLibraries\" & VersionYear & "Bridge.dll") Or File.Exists("C:\RFTools\" & VersionYear & "UpdatedLibraries\" & VersionYear & "Bridge.dll") Then
+                    If File.Exists(TempFolder & VersionYear & "UpdatedLibraries\" & VersionYear & "Bridge.dll") Or File.Exists("C:\RFTools\" & VersionYear & "UpdatedLibraries\" & VersionYear & "Bridge.dll") Then
                         UseAlternateMethod = True
                         GoTo NewAttempt
                     End If
@@ -342,7 +342,7 @@ NewAttempt:
                 'Create needed folders
                 Try
                     My.Computer.FileSystem.CreateDirectory(CurrentInstallFolder)
-                    If UseAlternateMethod Then My.Computer.FileSystem.CreateDirectory(DocPath & "\RFTools Files\Updates\" & VersionYear & "UpdatedLibraries\")
+                    If UseAlternateMethod Then My.Computer.FileSystem.CreateDirectory(TempFolder & VersionYear & "UpdatedLibraries\")
                 Catch ex As Exception
                 End Try
 
@@ -353,7 +353,7 @@ RetryFileAccess:
                     Me.Dispatcher.BeginInvoke(New UpdateUIDelegate(AddressOf UpdateUI))
 
                     Dim FileDestination As String = CurrentInstallFolder & aFile
-                    If (UseAlternateMethod Or File.Exists(DocPath & "\RFTools Files\Updates\" & VersionYear & "UpdatedLibraries\" & aFile)) AndAlso Not aFile.Contains(VersionYear & "Ribbon") Then FileDestination = DocPath & "\RFTools Files\Updates\" & VersionYear & "UpdatedLibraries\" & aFile
+                    If (UseAlternateMethod Or File.Exists(TempFolder & VersionYear & "UpdatedLibraries\" & aFile)) AndAlso Not aFile.Contains(VersionYear & "Ribbon") Then FileDestination = TempFolder & VersionYear & "UpdatedLibraries\" & aFile
                     If System.IO.File.Exists(FileDestination) Or UseAlternateMethod Then
                         Dim SecondAttempt As Boolean = False
                         Try
